@@ -1,0 +1,3 @@
+Public Class Th2DCalB
+    Inherits System.Windows.Forms.Form
+End Class

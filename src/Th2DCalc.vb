@@ -1,0 +1,3 @@
+Public Class Th2DCalc
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class Th2DDraw1
+    Inherits System.Windows.Forms.Form
+End Class
