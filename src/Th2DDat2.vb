@@ -1790,4 +1790,9 @@ Public Class Th2DDat2
     Private Sub OpenFileDialog1_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         KfileOK = 1
     End Sub
+
+    Private Sub DataGrid1_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles DataGrid1.DataBindingComplete
+        ' Columns are fitted after each bind; AllCells in the designer throws under Mono.
+        DataGrid1.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
+    End Sub
 End Class

@@ -2475,4 +2475,9 @@ Public Class Th2DDraw2
         KmouseDchange = 1
         Me.Close()      '88/07/27
     End Sub
+
+    Private Sub DataGrid1_DataBindingComplete(ByVal sender As Object, ByVal e As DataGridViewBindingCompleteEventArgs) Handles DataGrid1.DataBindingComplete
+        ' Columns are fitted after each bind; AllCells in the designer throws under Mono.
+        DataGrid1.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
+    End Sub
 End Class
