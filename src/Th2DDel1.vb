@@ -73,7 +73,7 @@ Public Class Th2DDel1
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim i, j, k, m, n As Integer
         Dim cbuf() As String
-        Dim ke(), kp(), ks() As Integer
+        Dim ke(), kp(), ks(0) As Integer
         '削除する要素の指定
         ReDim Kdel(Nelem)
         Ndel = 0
