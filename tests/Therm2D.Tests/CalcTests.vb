@@ -1,0 +1,69 @@
+''' <summary>
+''' 定常解析, 非定常解析 and the batch runs (Th2DCalc, Th2DCalB, solved by Th2DCal4).
+''' </summary>
+Public Class CalcTests
+    Implements IDisposable
+
+    <Fact>
+    Sub SteadySolveGivesLinearProfile()
+        Dim rep = Solve("square.dat", Sub(m) m.MenuCal0.PerformClick())
+        Dim t = Blocks(rep).Single()
+        Assert.Equal({50.0, 50.0}, {t(1), t(5)})
+    End Sub
+
+    <Fact>
+    Sub TransientWritesEachOutputTimeRisingToSteady()
+        Dim rep = Solve("square.dat", Sub(m)
+                                          m.MenuCal1.PerformClick()
+                                          Dim calc = Application.OpenForms.OfType(Of Th2DCalc)().Single()
+                                          calc.TextBox3.Text = "1"
+                                          calc.TextBox4.Text = "4"
+                                          calc.TextBox7.Text = "0.01"
+                                      End Sub)
+        Dim mid = Blocks(rep).Select(Function(t) t(1)).ToList()
+        Assert.Equal(5, mid.Count)
+        For i = 1 To 4
+            Assert.True(mid(i) > mid(i - 1), String.Join(", ", mid))
+        Next
+        Assert.InRange(mid(4), 49.0, 50.0)
+    End Sub
+
+    <Fact>
+    Sub BatchSolvesEachFileWithoutMessages()
+        Dim fa = Data.Copy("square.dat")
+        Dim fb = Data.Copy("two.dat")
+        Dim menu As New Th2DMenu
+        menu.Show()
+        menu.MenuCal2.PerformClick()
+        Dim calc = Application.OpenForms.OfType(Of Th2DCalB)().Single()
+        Ui.Expect(PickFile("""" & fa & """ """ & fb & """"))
+        calc.Button3.PerformClick()
+        calc.Button1.PerformClick()
+        Assert.Equal({"バッチ処理終了: 2 個のデータファイルの計算が終了しました。"}, Ui.Seen)
+        Assert.True(File.Exists(Path.ChangeExtension(fa, ".rep")))
+        Assert.True(File.Exists(Path.ChangeExtension(fb, ".rep")))
+    End Sub
+
+    ''' <summary>Opens the set-up window from the menu on a copy of the model, presses 設定 and
+    ''' returns the result file.</summary>
+    Private Function Solve(name As String, open As Action(Of Th2DMenu)) As String
+        Fm = Data.Copy(name)
+        Dim menu As New Th2DMenu
+        menu.Show()
+        open(menu)
+        Ui.Expect(Press("OK"))
+        Application.OpenForms.OfType(Of Th2DCalc)().Single().Button1.PerformClick()
+        Return Path.ChangeExtension(Fm, ".rep")
+    End Function
+
+    ''' <summary>The node temperatures of each block of the result file, node 1 first.</summary>
+    Private Function Blocks(rep As String) As List(Of Double())
+        Dim lines = File.ReadAllLines(rep)
+        Return Enumerable.Range(0, lines.Length).Where(Function(i) lines(i) = "＜節点番号、温度＞").
+            Select(Function(i) lines.Skip(i + 1).Take(Npoint).Select(Function(l) Val(l.Split(","c)(1))).ToArray()).ToList()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+    End Sub
+End Class
