@@ -1312,7 +1312,7 @@ Public Class Th2DCal4
                     ks = Th2DCom.Kcomp(Th2DCom.Nrest(kjc))
                     kef = Th2DCom.Ndim * (ks - 1) + 1
                     temp = Th2DCom.TempFix(kjc, 1)
-                    RestCond(kef, mb, temp)
+                    If temp > -998.9 Then RestCond(kef, mb, temp)
                 Next
             End If
             Solver1(mb)
@@ -1400,7 +1400,7 @@ Public Class Th2DCal4
                         i = Th2DCom.Kcomp(Th2DCom.Nrest(kjc))
                         kef = Th2DCom.Ndim * (i - 1) + 1
                         temp = Th2DCom.TempFix(kjc, jstep)
-                        RestCond(kef, mb, temp)
+                        If temp > -998.9 Then RestCond(kef, mb, temp)
                     Next
                 End If
                 Solver1(mb)

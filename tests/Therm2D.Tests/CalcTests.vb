@@ -44,6 +44,12 @@ Public Class CalcTests
         Assert.True(File.Exists(Path.ChangeExtension(fb, ".rep")))
     End Sub
 
+    <Fact>
+    Sub FixedTemperatureOfMinus999IsOff()
+        Dim rep = Solve("square-off.dat", Sub(m) m.MenuCal0.PerformClick())
+        Assert.All(Blocks(rep).Single(), Sub(v) Assert.Equal(100.0, v))
+    End Sub
+
     ''' <summary>Opens the set-up window from the menu on a copy of the model, presses 設定 and
     ''' returns the result file.</summary>
     Private Function Solve(name As String, open As Action(Of Th2DMenu)) As String
