@@ -1,0 +1,97 @@
+''' <summary>
+''' Editing data on the drawing: 構造の作画 (Th2DDraw) with データ設定モード → Th2DDraw1 → Th2DDraw2.
+''' </summary>
+Public Class DrawEditTests
+    Implements IDisposable
+
+    <Fact>
+    Sub RightClickAddsHeatFluxSide()
+        Dim draw = OpenDrawing()
+        Click(draw, MouseButtons.Right, 0.5, 0.5)
+        Dim grid = Choose("熱流束境界")
+        Fill(grid, {"", "1", "2", "3", "10"})
+        Ui.Expect(Press("OK"))
+        grid.Button1.PerformClick()
+        Assert.Equal(1, Nflux)
+        Assert.Equal({1, 2, 3}, {Kpflux(1, 1), Kpflux(1, 2), Kpflux(1, 3)})
+    End Sub
+
+    <Fact>
+    Sub CtrlDragFixesEveryNodeInRectangle()
+        Dim draw = OpenDrawing()
+        Raise(draw, "KeyDown", New KeyEventArgs(Keys.ControlKey Or Keys.Control))
+        Click(draw, MouseButtons.Left, -0.05, 1.05)
+        Click(draw, MouseButtons.Left, 0.1, -0.05, "MouseMove", "MouseUp")
+        Dim grid = Choose("温度固定境界")
+        Fill(grid, {"50"})
+        Ui.Expect(Press("OK"))
+        grid.Button1.PerformClick()
+        Assert.Equal(3, Nbound)
+        For k = 1 To Nbound
+            Assert.Equal(0.0F, X(Nrest(k)))
+            Assert.Equal(50.0F, TempFix(k, 1))
+        Next
+    End Sub
+
+    <Fact>
+    Sub RightClickAddsSecondRadiationGroup()
+        Dim draw = OpenDrawing()
+        For g = 1 To 2
+            Click(draw, MouseButtons.Right, 0.5, 0.5)
+            Dim grid = Choose("熱放射グループ")
+            Fill(grid, {g.ToString(), "1", "1", "2", "3", "0.8"})
+            Ui.Expect(Press("OK"))
+            grid.Button1.PerformClick()
+        Next
+        Assert.Equal(2, NradG)
+        Assert.Equal(2, MemRad(2, 1, 2))
+    End Sub
+
+    ''' <summary>Reads two.dat and opens 構造の作画 with データ設定モード ticked. Activated, which
+    ''' clears KDrawDatMod after a rectangle, never fires under a bare Xvfb.</summary>
+    Private Function OpenDrawing() As Th2DDraw
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(Data.Copy("two.dat")))
+        menu.MenuFile0.PerformClick()
+        menu.MenuFile5.PerformClick()
+        KDrawDatMod = 0
+        Dim draw = Application.OpenForms.OfType(Of Th2DDraw)().Single()
+        draw.CheckBox6.Checked = True
+        Return draw
+    End Function
+
+    ''' <summary>Raises the picture's mouse events at model point (x, y).</summary>
+    Private Sub Click(draw As Th2DDraw, button As MouseButtons, x As Single, y As Single,
+                      ParamArray events() As String)
+        XYCalc2(Kaxis, x, y)
+        If events.Length = 0 Then events = {"MouseDown"}
+        For Each name In events
+            Raise(draw.PictureBox1, name, New MouseEventArgs(button, 1, CInt(x), CInt(y), 0))
+        Next
+    End Sub
+
+    Private Sub Raise(c As Control, name As String, e As EventArgs)
+        c.GetType().GetMethod("On" & name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
+    End Sub
+
+    ''' <summary>Presses the kind's button on Th2DDraw1 and returns the Th2DDraw2 it opens.</summary>
+    Private Function Choose(kind As String) As Th2DDraw2
+        Dim pick = Application.OpenForms.OfType(Of Th2DDraw1)().Single()
+        pick.Controls.OfType(Of Button)().First(Function(b) b.Text = kind).PerformClick()
+        Return Application.OpenForms.OfType(Of Th2DDraw2)().Single()
+    End Function
+
+    ''' <summary>Types values into the grid's last row, the one for adding (the only one in
+    ''' rectangle mode); "" leaves a cell as it is.</summary>
+    Private Sub Fill(grid As Th2DDraw2, values() As String)
+        Dim rows = CType(grid.DataGrid1.DataSource, DataTable).Rows
+        For k = 0 To values.Length - 1
+            If values(k) <> "" Then rows(rows.Count - 1)(k) = values(k)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+    End Sub
+End Class
