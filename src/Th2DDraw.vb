@@ -867,6 +867,9 @@ Public Class Th2DDraw
                     Nstore = Nstore + 1
                     Call ReDrawExe()
                     If CheckBox6.Checked = True Then
+                        ' Element mode; Activated, which clears a rectangle's mode, never fires
+                        ' under Mono.
+                        Th2DCom.KDrawDatMod = 0
                         Dim frmDataInput As New Th2DDraw1
                         frmDataInput.Show()
                     End If

@@ -7,6 +7,7 @@ Public Class DrawEditTests
     <Fact>
     Sub RightClickAddsHeatFluxSide()
         Dim draw = OpenDrawing()
+        KDrawDatMod = 1 ' as an earlier rectangle leaves it
         Click(draw, MouseButtons.Right, 0.5, 0.5)
         Dim grid = Choose("熱流束境界")
         Fill(grid, {"", "1", "2", "3", "10"})
@@ -47,15 +48,13 @@ Public Class DrawEditTests
         Assert.Equal(2, MemRad(2, 1, 2))
     End Sub
 
-    ''' <summary>Reads two.dat and opens 構造の作画 with データ設定モード ticked. Activated, which
-    ''' clears KDrawDatMod after a rectangle, never fires under a bare Xvfb.</summary>
+    ''' <summary>Reads two.dat and opens 構造の作画 with データ設定モード ticked.</summary>
     Private Function OpenDrawing() As Th2DDraw
         Dim menu As New Th2DMenu
         menu.Show()
         Ui.Expect(PickFile(Data.Copy("two.dat")))
         menu.MenuFile0.PerformClick()
         menu.MenuFile5.PerformClick()
-        KDrawDatMod = 0
         Dim draw = Application.OpenForms.OfType(Of Th2DDraw)().Single()
         draw.CheckBox6.Checked = True
         Return draw
