@@ -218,8 +218,6 @@ Public Class Th2DMenu
         InOut = 2   '変換のためのConvert2Dが呼び出される（アウトプット有）
         Dim Form05 As New AnalDat6
         Form05.Show()
-        ' Show does not wait for the form, so this message appears as soon as the form opens.
-        MsgBox("FEM2DファイルをTherm2Dファイルに変換しました。" & vbCrLf & "保存が必要です!", , "ファイル変換終了")
     End Sub
 
     Private Sub Th2D_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
