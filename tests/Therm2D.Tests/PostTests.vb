@@ -1,0 +1,95 @@
+''' <summary>
+''' 後処理 (Th2DPost): 等温線図の作画, スライドショー, 主要値表示 and グラフデータ, on the result
+''' files data/square.rep (steady) and data/square-t.rep (transient, output at 0, .25, .5, .75 and
+''' 1), both written by Th2DCal4 from square.dat.
+''' </summary>
+Public Class PostTests
+    Implements IDisposable
+
+    ''' <summary>Takes a copy of square.dat as the model, opens 後処理 with the menu item that click
+    ''' presses, gives it data/name as the result file, presses 設定 and returns the model's path.</summary>
+    Private Function Post(click As Action(Of Th2DMenu), name As String) As String
+        Fm = Data.Copy("square.dat")
+        Dim menu As New Th2DMenu
+        menu.Show()
+        click(menu)
+        Dim form = Application.OpenForms.OfType(Of Th2DPost)().Single()
+        form.TextBox2.Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
+        form.Button1.PerformClick()
+        Return Fm
+    End Function
+
+    ''' <summary>The colour drawn at model point (x, 0.5) of the picture.</summary>
+    Private Function ColourAt(picture As Drawing.Image, x As Single) As Drawing.Color
+        Dim y = 0.5F
+        XYCalc2(Kaxis, x, y)
+        Return CType(picture, Drawing.Bitmap).GetPixel(CInt(x), CInt(y))
+    End Function
+
+    <Fact>
+    Sub ContourColoursSteadyResult()
+        Post(Sub(m) m.MenuContour.PerformClick(), "square.rep")
+        Dim setup = Application.OpenForms.OfType(Of Th2DPos1)().Single()
+        Assert.Equal("温度範囲は 0～ 100", setup.Label3.Text)
+        setup.Button1.PerformClick()
+        Dim plot = Application.OpenForms.OfType(Of Th2DPos2)().Single()
+        Dim cold = ColourAt(plot.PictureBox1.Image, 0.1F)
+        Dim hot = ColourAt(plot.PictureBox1.Image, 0.9F)
+        Assert.True(cold.B > cold.R And hot.R > hot.B, cold.ToString() & hot.ToString())
+    End Sub
+
+    <Fact>
+    Sub SlideShowSavesOneJpegPerTime()
+        Dim model = Post(Sub(m) m.MenuContourS.PerformClick(), "square-t.rep")
+        Application.OpenForms.OfType(Of Th2DPos1)().Single().Button1.PerformClick()
+        Dim show = Application.OpenForms.OfType(Of Th2DPos3)().Single()
+        Dim dir = Path.GetDirectoryName(model)
+        Ui.Expect(PickSave(Path.Combine(dir, "slide.jpg")))
+        show.Button7.PerformClick()
+        Ui.Expect()
+        show.Button8.PerformClick()
+        Assert.Equal({"動作終了: スライドのファイル保存が終了しました！"}, Ui.Seen)
+        Dim frames = Directory.GetFiles(dir, "slide*.jpg").OrderBy(Function(f) f).ToArray()
+        Assert.Equal({"slide.jpg", "slide_0001.jpg", "slide_0002.jpg", "slide_0003.jpg", "slide_0004.jpg"},
+                     frames.Select(Function(f) Path.GetFileName(f)))
+        Dim first = ColourAt(Drawing.Image.FromFile(frames(0)), 0.9F)
+        Dim last = ColourAt(Drawing.Image.FromFile(frames(4)), 0.9F)
+        Assert.True(first.B > first.R And last.R > last.B, first.ToString() & last.ToString())
+    End Sub
+
+    <Fact>
+    Sub KeyValuesShownAndCopied()
+        Ui.Expect(Press("Yes"))
+        Post(Sub(m) m.MenuPostKD.PerformClick(), "square.rep")
+        Assert.Contains("TempMax,     100,                3", Ui.Seen.Single())
+        Assert.Contains("TempMax,     100,                3", Clipboard.GetText())
+    End Sub
+
+    <Fact>
+    Sub GraphDataWritesNodeHistory()
+        Dim model = Post(Sub(m) m.MenuGraphData.PerformClick(), "square-t.rep")
+        Dim graph = Application.OpenForms.OfType(Of Th2DPos4)().Single()
+        graph.TextBox1.Text = "1"
+        graph.Button1.PerformClick()
+        Dim nodes = Application.OpenForms.OfType(Of Th2DPos5)().Single()
+        nodes.DataGrid1(0, 1) = "2"
+        Ui.Expect()
+        nodes.Button1.PerformClick()
+        Assert.Equal({"計算終了: グラフデータをファイル出力しました。"}, Ui.Seen)
+        Dim lines = File.ReadAllLines(Path.ChangeExtension(model, Nothing) & "-Graph.txt")
+        Assert.Equal({"時間、節点2", " 0,   0", " .25,   44.73", " .5,   49.77", " .75,   50.03", " 1,   50", "END"},
+                     lines.Skip(6))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+    End Sub
+End Class
+
+Friend Module Dialogs
+    ''' <summary>Gives a save dialog this path from the message loop rather than from the timer,
+    ''' so that the timer still answers the create or overwrite prompt the dialog then opens.</summary>
+    Function PickSave(path As String) As Action(Of Form)
+        Return Sub(f) f.BeginInvoke(PickFile(path), f)
+    End Function
+End Module
