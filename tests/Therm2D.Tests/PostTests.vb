@@ -85,11 +85,3 @@ Public Class PostTests
         CloseAll()
     End Sub
 End Class
-
-Friend Module Dialogs
-    ''' <summary>Gives a save dialog this path from the message loop rather than from the timer,
-    ''' so that the timer still answers the create or overwrite prompt the dialog then opens.</summary>
-    Function PickSave(path As String) As Action(Of Form)
-        Return Sub(f) f.BeginInvoke(PickFile(path), f)
-    End Function
-End Module

@@ -51,6 +51,12 @@ Friend Module Ui
                End Sub
     End Function
 
+    ''' <summary>PickFile for a save dialog, run from the message loop rather than from the timer,
+    ''' so that the timer still answers the create or overwrite prompt the dialog then opens.</summary>
+    Function PickSave(path As String) As Action(Of Form)
+        Return Sub(f) f.BeginInvoke(PickFile(path), f)
+    End Function
+
     Private Sub Click(f As Form, text As String)
         f.Controls.OfType(Of Button)().First(Function(b) b.Text = text).PerformClick()
     End Sub
