@@ -173,8 +173,8 @@ Public Class Th2DPos1
             Kcolorfill = 1
         End If
 
-        ' Time and cycle input is only checked here for KindPost 0. Only upper limits are tested.
-        If Mstat > 0 And KindPost = 0 Then
+        ' Time and cycle input is checked here for KindPost 1. Only upper limits are tested.
+        If Mstat > 0 And KindPost = 1 Then
             Dim err As Integer = 0
             If Nstep = 1 Then  '時間メッシュ
                 Ktime = CInt(Val(TextBox4.Text))

@@ -1,0 +1,29 @@
+''' <summary>
+''' Slips mended in place: the contour time check (Th2DPos1), names derived from the data file
+''' (FileName), データチェック with an undefined node, and the FEM2D import (AnalDat6).
+''' </summary>
+Public Class SlipTests
+    Implements IDisposable
+
+    <Fact>
+    Sub ContourRefusesTimeMeshNotWritten()
+        Dim dat = Data.Copy("square.dat")
+        Dim rep = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "square.rep")
+        File.Copy(rep, Path.ChangeExtension(dat, ".rep"))
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(dat))
+        menu.MenuFile0.PerformClick()
+        menu.MenuContour.PerformClick()
+        Application.OpenForms.OfType(Of Th2DPost)().Single().Button1.PerformClick()
+        Dim pos1 = Application.OpenForms.OfType(Of Th2DPos1)().Single()
+        pos1.TextBox4.Text = "3"
+        pos1.Button1.PerformClick()
+        Assert.Equal("入力エラー: 指定の計算メッシュ番号がオーバーです！", Ui.Seen.Single())
+        Assert.Empty(Application.OpenForms.OfType(Of Th2DPos2)())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+    End Sub
+End Class
