@@ -1002,13 +1002,13 @@ Module Th2DCom
     End Sub
 
     ''' <summary>
-    ''' Cuts fxx before its first '.', so "run.v2.dat" gives "run"; a name without a dot comes back
-    ''' whole.
+    ''' Cuts fxx before the last '.' of its file name, so "my.data/run.v2.dat" gives
+    ''' "my.data/run.v2"; a name without a dot comes back whole.
     ''' </summary>
     Sub FileName(ByVal fxx As String, ByRef fxb As String)
         Dim ncount As Integer
-        ncount = InStr(fxx, ".")
-        If ncount > 0 Then
+        ncount = InStrRev(fxx, ".")
+        If ncount > InStrRev(fxx, "\") And ncount > InStrRev(fxx, "/") Then
             fxb = Left(fxx, ncount - 1)
         Else
             fxb = fxx

@@ -23,6 +23,19 @@ Public Class SlipTests
         Assert.Empty(Application.OpenForms.OfType(Of Th2DPos2)())
     End Sub
 
+    <Fact>
+    Sub ResultsFileNameKeepsDottedFolder()
+        Dim dir = Path.GetDirectoryName(Data.Copy("square.dat"))
+        Directory.Move(dir, dir & ".v2")
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(Path.Combine(dir & ".v2", "square.dat")))
+        menu.MenuFile0.PerformClick()
+        menu.MenuContour.PerformClick()
+        Dim post = Application.OpenForms.OfType(Of Th2DPost)().Single()
+        Assert.Equal(Path.Combine(dir & ".v2", "square.rep"), post.TextBox2.Text)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
     End Sub
