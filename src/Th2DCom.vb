@@ -95,7 +95,7 @@ Module Th2DCom
     Sub DataCheck(ByVal kdisp As Integer, ByRef num As Integer)
         Dim aa, msg As String, abuf(10) As String
         Dim i, j, k, im, ip, [is], b1, b3, b8, a1, a3, a8, c3 As Integer
-        Dim ic, ia, jb, nx, nc, ke, jst As Integer
+        Dim ic, ia, jb, nx, nc, ke, jst, kover As Integer
         Dim kcbuf() As Integer, kside(,) As Integer, db, dx, dy As Single
         msg = "になっています！" : num = 0
         ' Only Ntype 2 and 4 are accepted. DfileOutU labels type 2 coordinates X-Y and the other
@@ -132,8 +132,8 @@ Module Th2DCom
             aa = "Error" & LTrim(Str(num))
             abuf(num) = aa & "  境界条件が設定されていません！"
         End If
-        ' Material and node references are range-checked here, before the later passes use node
-        ' numbers as indices.
+        ' Material and node references are range-checked here. A node number out of range stops the
+        ' check below, before the later passes use node numbers as indices.
         For i = 1 To Nelem '##### Ver.3.4Add ######
             im = NumMat(i)
             If im < 1 Or im > Nmat Then
@@ -149,7 +149,7 @@ Module Th2DCom
             For j = 1 To 8
                 ip = NNelem(i, j)
                 If ip < 1 Or ip > Npoint Then
-                    num = num + 1
+                    num = num + 1 : kover = 1
                     aa = "Error" & LTrim(Str(num))
                     aa = aa & "  要素番号" & Str(i) & "の"
                     aa = aa & " 節点番号" & Str(ip)
@@ -178,6 +178,10 @@ Module Th2DCom
                 End If
             Next
         Next
+        If kover > 0 Then
+            ErrorDisp(1, num, abuf)
+            Exit Sub
+        End If
         ' Only exact coordinate equality counts. This pass grows with the square of Npoint.
         For i = 1 To Npoint - 1 'Ver.2.08
             For j = i + 1 To Npoint

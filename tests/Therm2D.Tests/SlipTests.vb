@@ -36,6 +36,17 @@ Public Class SlipTests
         Assert.Equal(Path.Combine(dir & ".v2", "square.rep"), post.TextBox2.Text)
     End Sub
 
+    <Fact>
+    Sub DataCheckReportsUndefinedElementNode()
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(Data.Copy("square.dat")))
+        menu.MenuFile0.PerformClick()
+        NNelem(1, 2) = 9   ' beyond Npoint, as if typed so in the element grid
+        menu.MenuFile8.PerformClick()
+        Assert.StartsWith("データエラー: Error1  要素番号 1の 節点番号 9は定義されていません！", Ui.Seen.Single())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
     End Sub
