@@ -128,7 +128,7 @@ Public Class AnalDat6
 
         ' Arrays are used from index 1, so index 0 stays unused.
         ReDim NNelem(Nelem, 8), NumMat(Nelem)
-        ReDim X(Npoint), Y(Npoint)
+        ReDim X(Npoint), Y(Npoint), TempInit(Npoint)
 
         ' Skips lines up to the exact heading "材料データの成分数", then skips one more line.
         Do
@@ -203,6 +203,7 @@ Public Class AnalDat6
             NMdiv(im) = 1
 
         Next
+        NMdivMax = 1
         '
     End Sub
     '

@@ -47,6 +47,20 @@ Public Class SlipTests
         Assert.StartsWith("データエラー: Error1  要素番号 1の 節点番号 9は定義されていません！", Ui.Seen.Single())
     End Sub
 
+    <Fact>
+    Sub Fem2dImportSizesInitialTemperaturesAndDivisions()
+        TempInit = Nothing : NMdivMax = 0   ' as at start, before any model was read
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(Data.Copy("fem2d.dat")))
+        menu.MenuFile9.PerformClick()
+        Assert.Equal(1, NMdivMax)
+        Ui.Expect(Type("1"), Type("50"))
+        menu.MenuMatTemp.PerformClick()
+        Assert.Equal("設定完了: 指定材料の初期温度を一括設定しました！", Ui.Seen.Single())
+        Assert.Equal(50, TempInit(8))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
     End Sub
