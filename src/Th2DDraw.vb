@@ -1067,7 +1067,6 @@ Public Class Th2DDraw
         ' This prints PicImage at scale 1, not the zoomed screen. HasMorePages stays false, so the
         ' output is one page.
         gr2.DrawImage(PictureBox1.Image, 20, 60, 600, 450)
-        gr2.Dispose()
     End Sub
 
     ''' <summary>

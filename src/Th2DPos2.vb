@@ -2071,8 +2071,6 @@ Partial Public Class Th2DPos2
         gr.DrawImage( _
                   PictureBox1.Image, 20, y, 720, 450)
 
-        gr.Dispose()
-
     End Sub
     Private Sub Th2DPos2_KeyPress(ByVal sender As Object, _
                                   ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress

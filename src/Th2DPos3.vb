@@ -2112,8 +2112,6 @@ L010:
         ' title and the optional rotation note.
         gr.DrawImage(PictureBox1.Image, 20, i, 720, 450)
 
-        ' オブジェクト破棄
-        gr.Dispose()
         Exit Sub
     End Sub
 
