@@ -2036,6 +2036,10 @@ Partial Public Class Th2DPos2
         Dim y As Integer
 
         gr = e.Graphics
+        ' Mono places text in points whatever PageUnit is. Points scaled by 0.72 are the 1/100 inch
+        ' of the default Display unit, so text and picture keep one layout.
+        gr.PageUnit = GraphicsUnit.Point
+        gr.ScaleTransform(0.72F, 0.72F)
 
         Dim fontH As New Font("ＭＳ ゴシック", 12)
         Dim font1 As New Font("ＭＳ ゴシック", 10)

@@ -2099,6 +2099,10 @@ L010:
         Dim Font As New System.Drawing.Font("ＭＳ ゴシック", 12)
         Dim Font1 As New System.Drawing.Font("ＭＳ ゴシック", 10)
         Dim Brush_b As New SolidBrush(Color.Black)
+        ' Mono places text in points whatever PageUnit is. Points scaled by 0.72 are the 1/100 inch
+        ' of the default Display unit, so text and picture keep one layout.
+        gr.PageUnit = GraphicsUnit.Point
+        gr.ScaleTransform(0.72F, 0.72F)
         gr.DrawString(Th2DCom.Title, Font, Brush_b, 20, 20)
         i = 20
         If Th2DCom.Kaxis > 0 Then
