@@ -2036,6 +2036,10 @@ Partial Public Class Th2DPos2
         Dim y As Integer
 
         gr = e.Graphics
+        ' Mono places text in points whatever PageUnit is. Points scaled by 0.72 are the 1/100 inch
+        ' of the default Display unit, so text and picture keep one layout.
+        gr.PageUnit = GraphicsUnit.Point
+        gr.ScaleTransform(0.72F, 0.72F)
 
         Dim fontH As New Font("ＭＳ ゴシック", 12)
         Dim font1 As New Font("ＭＳ ゴシック", 10)
@@ -2070,8 +2074,6 @@ Partial Public Class Th2DPos2
         ' Scales the plot into a fixed 720 x 450 area whatever the bitmap size.
         gr.DrawImage( _
                   PictureBox1.Image, 20, y, 720, 450)
-
-        gr.Dispose()
 
     End Sub
     Private Sub Th2DPos2_KeyPress(ByVal sender As Object, _
