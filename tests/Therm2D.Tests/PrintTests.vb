@@ -28,16 +28,13 @@ Public Class PrintTests
         AssertPrints(Post(Of Th2DPos3)(Menu.MenuContourS).Button1)
     End Sub
 
-    ''' <summary>Writes the results file of a short transient run with the solver form, then opens
-    ''' the result window through the menu item and the two 設定 buttons.</summary>
+    ''' <summary>Opens the result window of data/square-t.rep (transient) through the menu item
+    ''' and the two 設定 buttons.</summary>
     Private Function Post(Of T As Form)(item As MenuItem) As T
-        Fy = Path.ChangeExtension(Fm, ".rep")
-        Mstat = 1 : KindBatch = 1
-        TimeMax = 1 : Ntime = 4 : DtimeInit = 0.01 : DtempMax = 10
-        Dim calc As New Th2DCal4
-        calc.Show()
         item.PerformClick()
-        Shown(Of Th2DPost)().Button1.PerformClick()
+        Dim setup = Shown(Of Th2DPost)()
+        setup.TextBox2.Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "square-t.rep")
+        setup.Button1.PerformClick()
         Shown(Of Th2DPos1)().Button1.PerformClick()
         Return Shown(Of T)()
     End Function
