@@ -1,3 +1,4 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Th2DDat4
     Inherits System.Windows.Forms.Form
 
