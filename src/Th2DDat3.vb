@@ -68,7 +68,7 @@ Public Class Th2DDat3
         Label1.Text = "熱放射グループ" & Str(kb) & " の入力"
         Label2.Text = "［辺の節点順］要素を左側に見る順序"
         Label3.Text = "辺節点1に-1を入力すると、その行を削除・前詰めします。"
-        Call ButtonDisp(1)
+        Call ButtonDisp(2)
 
         dt1.MinimumCapacity = NumRad(kb)
         dt1.Columns.Add("辺No.", GetType(String))
