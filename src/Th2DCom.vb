@@ -2192,7 +2192,7 @@ Module Th2DCom
                 Next
             Next
             nmax = NumRad(1)
-            For i = 2 To NradG
+            For i = 2 To ngb
                 If NumRad(i) > nmax Then nmax = NumRad(i)
             Next
             NumRmax = nmax

@@ -1031,12 +1031,18 @@ Public Class Th2DDat2
         DataGrid1.FirstDisplayedScrollingColumnIndex = Jnum
     End Sub
     Private Sub RadGStore()
-        Dim i As Integer
+        Dim i, nr As Integer
+        Dim mbuf(3) As Integer
         ' Radiation-group data is a single row: column 0 holds the constant and column i holds the
-        ' edge count of group i.
+        ' edge count of group i. A larger count appends empty edges through RGdatAddG2, which grows
+        ' MemRad, EpsRad and NumRmax.
         SigmaG = Val(Dtx.Rows(0).Item(0))
         For i = 1 To NradG
-            NumRad(i) = CInt(Val(Dtx.Rows(0).Item(i)))
+            nr = CInt(Val(Dtx.Rows(0).Item(i)))
+            Do While NumRad(i) < nr
+                RGdatAddG2(i, mbuf, 0)
+            Loop
+            NumRad(i) = nr
         Next
     End Sub
     Private Sub RDatDisp()
