@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' データ入力・修正: Th2DDat1 → Th2DDat2 → (Th2DDat3) → Th2DDat4 → Th2DDat1.
 ''' </summary>
@@ -40,7 +38,7 @@ Public Class EntryTests
         d4.Button1.PerformClick()
         Opened(Of Th2DDat1)()
         File.WriteAllLines(Path.Combine(Application.StartupPath, "Therm2D.tmp"), {fm, ""})
-        Ui.Expect(Sub(f) f.BeginInvoke(New MethodInvoker(Sub() PickFile(fm)(f))), Press("OK"))
+        Ui.Expect(PickSave(fm), Press("OK"))
         menu.MenuFile3.PerformClick()
         Assert.True(File.Exists(fm))
         Ui.Expect()

@@ -1,6 +1,3 @@
-Imports System.Collections.Generic
-Imports System.Reflection
-
 ''' <summary>
 ''' Answers the modal dialogs a job opens (message boxes, input boxes, file dialogs) from a
 ''' WinForms timer, in the order the replies were queued. A dialog with no reply queued is
