@@ -117,10 +117,6 @@ Public Class EntryTests
         Return menu
     End Function
 
-    Private Function Opened(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().Last()
-    End Function
-
     ''' <summary>Types values into the cells from (col, row) rightwards and lifts the mouse, as a
     ''' user does; the mouse marks the grid changed.</summary>
     Private Sub Enter(g As DataGridView, row As Integer, col As Integer, ParamArray values() As String)

@@ -15,7 +15,7 @@ Public Class PrintTests
     <Fact>
     Sub DrawingPrintsAPage()
         Menu.MenuFile5.PerformClick()
-        AssertPrints(Shown(Of Th2DDraw)().Button1)
+        AssertPrints(Opened(Of Th2DDraw)().Button1)
     End Sub
 
     <Fact>
@@ -32,15 +32,11 @@ Public Class PrintTests
     ''' and the two 設定 buttons.</summary>
     Private Function Post(Of T As Form)(item As MenuItem) As T
         item.PerformClick()
-        Dim setup = Shown(Of Th2DPost)()
+        Dim setup = Opened(Of Th2DPost)()
         setup.TextBox2.Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "square-t.rep")
         setup.Button1.PerformClick()
-        Shown(Of Th2DPos1)().Button1.PerformClick()
-        Return Shown(Of T)()
-    End Function
-
-    Private Function Shown(Of T As Form)() As T
-        Return Application.OpenForms.OfType(Of T)().Last()
+        Opened(Of Th2DPos1)().Button1.PerformClick()
+        Return Opened(Of T)()
     End Function
 
     ''' <summary>Presses the print button and waits for cups-pdf to write a new PDF.</summary>

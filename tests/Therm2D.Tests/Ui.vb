@@ -78,6 +78,11 @@ Friend Module Ui
         End Try
     End Sub
 
+    ''' <summary>The form of this type opened last.</summary>
+    Function Opened(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().Last()
+    End Function
+
     ''' <summary>Runs the message loop until the condition holds or ten seconds pass.</summary>
     Function PumpUntil(condition As Func(Of Boolean)) As Boolean
         Dim until = DateTime.Now.AddSeconds(10)
