@@ -186,6 +186,8 @@ Public Class AnalDat6
 
         Nqint = 0
 
+        NradG = 0
+
         Ngaus = 3
 
         Ndim = 1

@@ -114,6 +114,19 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Sub Fem2dImportDropsRadiationGroupsOfModelBefore()
+        Open("group.dat")
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(Data.Copy("fem2d.dat")))
+        menu.MenuFile9.PerformClick()
+        Assert.Equal(0, NradG)
+        Ui.Expect()
+        menu.MenuFile8.PerformClick()
+        Assert.DoesNotContain("熱放射グループ", Ui.Seen.Single())
+    End Sub
+
+    <Fact>
     Sub VolumeWritesReport()
         Fm = Data.Copy("twomat.dat")
         Dim report = Path.ChangeExtension(Fm, Nothing) & "-Vol.rep"
