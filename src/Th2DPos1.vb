@@ -192,10 +192,10 @@ Public Class Th2DPos1
                     mes = "指定のステップ番号がオーバーです！"
                     err = 1
                 End If
-                ' Only output cycles exist in the file. With Idcycle = 5, cycle 10 passes and 12
-                ' is refused.
+                ' Only output cycles and the last cycle exist in the file. With Idcycle = 5 and
+                ' Ncycle = 12, cycles 10 and 12 pass and 11 is refused.
                 If Idcycle > 1 Then    '出力間隔が2以上の場合
-                    If Kcycle Mod Idcycle > 0 Then
+                    If Kcycle Mod Idcycle > 0 And Kcycle <> Ncycle Then
                         mes = "指定のサイクル番号は出力されていません！"
                         err = 1
                     End If

@@ -6,10 +6,11 @@
 Public Class PostTests
     Implements IDisposable
 
-    ''' <summary>Takes a copy of square.dat as the model, opens 後処理 with the menu item that click
-    ''' presses, gives it data/name as the result file, presses 設定 and returns the model's path.</summary>
-    Private Function Post(click As Action(Of Th2DMenu), name As String) As String
-        Fm = Data.Copy("square.dat")
+    ''' <summary>Takes a copy of the model (square.dat unless named), opens 後処理 with the menu item
+    ''' that click presses, gives it data/name as the result file, presses 設定 and returns the
+    ''' model's path.</summary>
+    Private Function Post(click As Action(Of Th2DMenu), name As String, Optional model As String = "square.dat") As String
+        Fm = Data.Copy(model)
         Dim menu As New Th2DMenu
         menu.Show()
         click(menu)
@@ -36,6 +37,23 @@ Public Class PostTests
         Dim cold = ColourAt(plot.PictureBox1.Image, 0.1F)
         Dim hot = ColourAt(plot.PictureBox1.Image, 0.9F)
         Assert.True(cold.B > cold.R And hot.R > hot.B, cold.ToString() & hot.ToString())
+    End Sub
+
+    ''' <summary>steps-t.rep: steps.dat (2 boundary steps) over 5 cycles, output every 2nd cycle,
+    ''' so cycles 0, 2, 4 and the last, 5, are in the file.</summary>
+    <Fact>
+    Sub ContourTakesLastCycleButNotOneNotWritten()
+        Post(Sub(m) m.MenuContour.PerformClick(), "steps-t.rep", "steps.dat")
+        Dim setup = Application.OpenForms.OfType(Of Th2DPos1)().Single()
+        setup.TextBox4.Text = "3"
+        setup.TextBox5.Text = "1"
+        Ui.Expect()
+        setup.Button1.PerformClick()
+        Assert.Equal({"入力エラー: 指定のサイクル番号は出力されていません！"}, Ui.Seen)
+        setup.TextBox4.Text = "5"
+        setup.Button1.PerformClick()
+        Assert.Single(Application.OpenForms.OfType(Of Th2DPos2)())
+        Assert.Equal(45.02F, Tu(2))
     End Sub
 
     <Fact>
