@@ -22,6 +22,16 @@ Public Class Th2DCalc
         KmatDumy = Val(TextBox9.Text)
         KdumyStart = Val(TextBox10.Text)
         RateDumy = Val(TextBox11.Text)
+        ' Refused here, since Th2DCal4 cannot open a result file without a name, and its time loop
+        ' never ends with a time step of 0 or less.
+        If KindBatch = 0 And Fy = "" Then
+            MsgBox("計算結果ファイルが指定されていません！", , "入力エラー")
+            Exit Sub
+        End If
+        If Mstat > 0 And DtimeInit <= 0 Then
+            MsgBox("計算時間間隔の初期値が" & Str(DtimeInit) & "になっています！", , "入力エラー")
+            Exit Sub
+        End If
         Kfile = FileB.Length
         For Kindex = 1 To Kfile
             Fm = FileB(Kindex - 1)
@@ -35,6 +45,11 @@ Public Class Th2DCalc
                 MsgBox(Fm & Cr & "入力データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
                 Exit Sub
             End Try
+            ' With one boundary step, nor does it with an end time of 0 or less.
+            If Mstat > 0 And Nstep = 1 And TimeMax <= 0 Then
+                MsgBox(Fm & Cr & "計算打切り時間が" & Str(TimeMax) & "になっています！", , "入力エラー")
+                Exit Sub
+            End If
             ' Th2DCal4 solves in its Load and, in batch mode, sets Kfinish instead of a message.
             Kfinish = 0
             Dim Form40 As New Th2DCal4

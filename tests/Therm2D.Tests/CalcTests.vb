@@ -29,6 +29,20 @@ Public Class CalcTests
     End Sub
 
     <Fact>
+    Sub EmptyResultFileIsRefusedAndWindowStays()
+        Fm = Data.Copy("square.dat")
+        Dim menu As New Th2DMenu
+        menu.Show()
+        menu.MenuCal0.PerformClick()
+        Dim calc = Application.OpenForms.OfType(Of Th2DCalc)().Single()
+        calc.TextBox2.Text = ""
+        Ui.Expect()
+        calc.Button1.PerformClick()
+        Assert.Equal({"入力エラー: 計算結果ファイルが指定されていません！"}, Ui.Seen)
+        Assert.True(calc.Visible)
+    End Sub
+
+    <Fact>
     Sub BatchSolvesEachFileWithoutMessages()
         Dim fa = Data.Copy("square.dat")
         Dim fb = Data.Copy("two.dat")
