@@ -382,9 +382,10 @@ Public Class Th2DCal3
                             e(2) = -((rdif2(1) * rdir(1) + rdif2(2) * rdir(2)))
 
                             ' Skips the pair when either surface turns more than about 89° away.
-                            ' Exit For drops the remaining kkg points for this kg.
+                            ' Continue For skips only this pair; the remaining kkg points are
+                            ' still tried.
                             If e(1) < areamax Or e(2) < areamax Then
-                                Exit For
+                                Continue For
                             End If
 
                             ' rdis is the squared distance returned by VectorCalG.

@@ -505,9 +505,9 @@ Public Class Th2DCal4
                             Ria(1) = vd1(1) * tb1(1) + vd1(2) * tb1(2)
                             Ria(2) = -(vd2(1) * tb1(1) + vd2(2) * tb1(2))
                             ' Skips point pairs that face away from each other or nearly graze.
-                            ' minview is cos(1.5533 rad), about 0.0175. Exit For leaves only the
-                            ' inner i2 loop, so the next Gauss point of side 1 is still tried.
-                            If (Ria(1) < minview Or Ria(2) < minview) Then Exit For
+                            ' minview is cos(1.5533 rad), about 0.0175. Continue For skips only
+                            ' this pair, so the later Gauss points of side 2 are still tried.
+                            If (Ria(1) < minview Or Ria(2) < minview) Then Continue For
                             ' sigma still holds the squared distance from VectorCalG at this
                             ' point. It is overwritten on the next line with the linearised
                             ' radiation coefficient, so these two lines must stay in this order.

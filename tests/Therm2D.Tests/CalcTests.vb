@@ -13,19 +13,22 @@ Public Class CalcTests
 
     <Fact>
     Sub TransientWritesEachOutputTimeRisingToSteady()
-        Dim rep = Solve("square.dat", Sub(m)
-                                          m.MenuCal1.PerformClick()
-                                          Dim calc = Application.OpenForms.OfType(Of Th2DCalc)().Single()
-                                          calc.TextBox3.Text = "1"
-                                          calc.TextBox4.Text = "4"
-                                          calc.TextBox7.Text = "0.01"
-                                      End Sub)
+        Dim rep = Solve("square.dat", Transient("1", "4", "0.01"))
         Dim mid = Blocks(rep).Select(Function(t) t(1)).ToList()
         Assert.Equal(5, mid.Count)
         For i = 1 To 4
             Assert.True(mid(i) > mid(i - 1), String.Join(", ", mid))
         Next
         Assert.InRange(mid(4), 49.0, 50.0)
+    End Sub
+
+    <Fact>
+    Sub RadiationGroupSideSeenOnlyByItsLaterPointsStillExchanges()
+        ' Of side 2 (nodes 15, 16, 9) only the first Gauss point lies above the plane of side 1,
+        ' so side 1 sees the later two.
+        Dim rep = Solve("cavity.dat", Transient("1", "1", "0.01"))
+        Dim t = Blocks(rep).Last()
+        Assert.True(t(1) < 999.0 And t(15) > 301.0, t(1) & ", " & t(15))
     End Sub
 
     <Fact>
@@ -74,6 +77,18 @@ Public Class CalcTests
         Ui.Expect(Press("OK"))
         Application.OpenForms.OfType(Of Th2DCalc)().Single().Button1.PerformClick()
         Return Path.ChangeExtension(Fm, ".rep")
+    End Function
+
+    ''' <summary>Opens 非定常解析 and sets the end time, the number of output times and the
+    ''' initial time step.</summary>
+    Private Function Transient(timeMax As String, outputs As String, dtime As String) As Action(Of Th2DMenu)
+        Return Sub(m)
+                   m.MenuCal1.PerformClick()
+                   Dim calc = Application.OpenForms.OfType(Of Th2DCalc)().Single()
+                   calc.TextBox3.Text = timeMax
+                   calc.TextBox4.Text = outputs
+                   calc.TextBox7.Text = dtime
+               End Sub
     End Function
 
     ''' <summary>The node temperatures of each block of the result file, node 1 first.</summary>

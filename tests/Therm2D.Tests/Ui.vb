@@ -94,7 +94,8 @@ Friend Module Ui
     End Function
 
     ''' <summary>Closes every form the test left open, and removes the files and shared state
-    ''' that the program keeps between jobs (options, recent files, last file names).</summary>
+    ''' that the program keeps between jobs (options, recent files, last file names, and the
+    ''' radiation counts that the steady menus check).</summary>
     Sub CloseAll()
         For Each f In Application.OpenForms.Cast(Of Form)().ToList()
             f.Close()
@@ -103,6 +104,6 @@ Friend Module Ui
             File.Delete(Path.Combine(Application.StartupPath, name))
         Next
         Array.Clear(UFileB, 0, UFileB.Length)
-        Fm = "" : Fy = "" : KdataChange = 0
+        Fm = "" : Fy = "" : KdataChange = 0 : Nrad = 0 : NradG = 0
     End Sub
 End Module
