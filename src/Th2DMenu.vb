@@ -299,6 +299,11 @@ Public Class Th2DMenu
         If iflag = 7 Then
             Exit Sub
         End If
+        ' Refused with radiation, as the interactive steady run in MenuCal0.
+        If Nrad > 0 Or NradG > 0 Then
+            MsgBox("熱放射がある場合は非定常解析になります！", , "条件エラー")
+            Exit Sub
+        End If
         Mstat = 0
         KindBatch = 1
         Dim Form10 As New Th2DCalB

@@ -62,6 +62,18 @@ Public Class CalcTests
     End Sub
 
     <Fact>
+    Sub SteadyBatchIsRefusedForAModelWithRadiation()
+        Fm = Data.Copy("group.dat")
+        DfileInputU(Fm)
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect()
+        menu.MenuCal2.PerformClick()
+        Assert.Equal({"条件エラー: 熱放射がある場合は非定常解析になります！"}, Ui.Seen)
+        Assert.Empty(Application.OpenForms.OfType(Of Th2DCalB)())
+    End Sub
+
+    <Fact>
     Sub FixedTemperatureOfMinus999IsOff()
         Dim rep = Solve("square-off.dat", Sub(m) m.MenuCal0.PerformClick())
         Assert.All(Blocks(rep).Single(), Sub(v) Assert.Equal(100.0, v))
