@@ -365,16 +365,18 @@ Public Class Th2DCal3
                     TE2(1) = Tu(Kcomp(k1)) : TE2(2) = Tu(Kcomp(k2)) : TE2(3) = Tu(Kcomp(k3))
                     For kg = 1 To Ngaus
                         s0 = PosGaus(kg)
-                        Call SideJacob(kg, rr)
-                        alen = rr
                         '0 は面1の法線ベクトルを求める
                         Call VectorCalc(0, kg, rdif)
+                        ' VectorCalc leaves Shape and XG at s0+0.01; SideJacob then sets them at
+                        ' the Gauss point. Likewise SideJacob2 after VectorCalc(1) below.
+                        Call SideJacob(kg, rr)
+                        alen = rr
                         For kkg = 1 To Ngaus
                             r2 = PosGaus(kkg)
-                            Call SideJacob2(kkg, rr2)
-                            alen2 = rr2
                             '1 は面2の法線ベクトルを求める
                             Call VectorCalc(1, kkg, rdif2)
+                            Call SideJacob2(kkg, rr2)
+                            alen2 = rr2
                             Call VectorCalG(kg, kkg, rdis, rdir)
                             'e(1) は面1から面2への方向余弦
                             e(1) = rdif(1) * rdir(1) + rdif(2) * rdir(2)

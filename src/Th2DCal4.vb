@@ -493,14 +493,15 @@ Public Class Th2DCal4
 
                     For i = 1 To Th2DCom.Ngaus
                         ts1 = Th2DCom.PosGaus(i)
-                        SideJacob(i, ds)
                         ' VectorCalc moves Shape, Ds, XG(i) and YG(i) to the point
-                        ' PosGaus(i)+0.01. TG(i) keeps the value set by SideJacob.
+                        ' PosGaus(i)+0.01, so SideJacob comes after it and sets them, and TG(i),
+                        ' at the Gauss point. Likewise VectorCalc(1) and SideJacob2 below.
                         Call VectorCalc(0, i, vd1) ''左側
+                        SideJacob(i, ds)
                         For i2 = 1 To Th2DCom.Ngaus
                             ts2 = Th2DCom.PosGaus(i2)
-                            SideJacob2(i2, ds2)
                             Call VectorCalc(1, i2, vd2) ''右側
+                            SideJacob2(i2, ds2)
                             Call VectorCalG(i, i2, sigma, tb1)
                             Ria(1) = vd1(1) * tb1(1) + vd1(2) * tb1(2)
                             Ria(2) = -(vd2(1) * tb1(1) + vd2(2) * tb1(2))
