@@ -525,7 +525,9 @@ Public Class Th2DCal3
         Call TimConv(sumsuub, tdateval)     'hh:mn:ss に変換
         tmpa = "残り " + sumsuub
         g.Clear(System.Drawing.Color.White)                    ' 表示消去
-        g.DrawString(tmpa, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)    ' PictureBoxに文字列を出力
+        Dim f As New Font("ＭＳ ゴシック", 9)
+        g.DrawString(tmpa, f, Brushes.Black, 1, 1)    ' PictureBoxに文字列を出力
+        f.Dispose()
         g.Dispose()                ' Graphics オブジェクトの解放
     End Sub
     Private Sub ResFile1U()
@@ -1458,6 +1460,8 @@ Public Class Th2DCal3
             Th2DCom.Kfinish = 1
         End If
         g.Dispose()                ' Graphics オブジェクトの解放
+        f.Dispose()
+        brs.Dispose()
         Me.Close()
     End Sub
 End Class

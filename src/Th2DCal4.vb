@@ -640,7 +640,9 @@ Public Class Th2DCal4
         Call TimConv(idsp, remasec)
         tima = "残り " & idsp
         gr.Clear(Color.White)
-        gr.DrawString(tima, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+        Dim fo As New Font("ＭＳ ゴシック", 9)
+        gr.DrawString(tima, fo, Brushes.Black, 1, 1)
+        fo.Dispose()
         gr.Dispose()
     End Sub
     Private Sub ResFile1U()
@@ -1548,6 +1550,8 @@ Public Class Th2DCal4
             Th2DCom.Kfinish = 1
         End If
         gr.Dispose()
+        fo.Dispose()
+        br.Dispose()
         Me.Close()
     End Sub
 

@@ -1217,6 +1217,7 @@ Module Th2DCom
             Case 1
                 gr.DrawLine(pen1, Xlower, Ylower, Xupper, Ylower)
         End Select
+        pen1.Dispose()
     End Sub
 
     ''' <summary>
@@ -1743,6 +1744,7 @@ Module Th2DCom
         Else
             gr.DrawString(aa, font1, Brushes.Gray, xb, yb)
         End If
+        font1.Dispose()
     End Sub
 
     ''' <summary>
@@ -1961,6 +1963,7 @@ Module Th2DCom
             pts(i - 1).Y = CInt(Ydraw(i) + 0.001)
         Next
         gr.FillPolygon(brush1, pts)
+        brush1.Dispose()
         If kind > 0 Then gr.DrawPolygon(Pens.Black, pts)
     End Sub
 
