@@ -365,16 +365,18 @@ Public Class Th2DCal3
                     TE2(1) = Tu(Kcomp(k1)) : TE2(2) = Tu(Kcomp(k2)) : TE2(3) = Tu(Kcomp(k3))
                     For kg = 1 To Ngaus
                         s0 = PosGaus(kg)
-                        Call SideJacob(kg, rr)
-                        alen = rr
                         '0 は面1の法線ベクトルを求める
                         Call VectorCalc(0, kg, rdif)
+                        ' VectorCalc leaves Shape and XG at s0+0.01; SideJacob then sets them at
+                        ' the Gauss point. Likewise SideJacob2 after VectorCalc(1) below.
+                        Call SideJacob(kg, rr)
+                        alen = rr
                         For kkg = 1 To Ngaus
                             r2 = PosGaus(kkg)
-                            Call SideJacob2(kkg, rr2)
-                            alen2 = rr2
                             '1 は面2の法線ベクトルを求める
                             Call VectorCalc(1, kkg, rdif2)
+                            Call SideJacob2(kkg, rr2)
+                            alen2 = rr2
                             Call VectorCalG(kg, kkg, rdis, rdir)
                             'e(1) は面1から面2への方向余弦
                             e(1) = rdif(1) * rdir(1) + rdif(2) * rdir(2)
@@ -382,9 +384,10 @@ Public Class Th2DCal3
                             e(2) = -((rdif2(1) * rdir(1) + rdif2(2) * rdir(2)))
 
                             ' Skips the pair when either surface turns more than about 89° away.
-                            ' Exit For drops the remaining kkg points for this kg.
+                            ' Continue For skips only this pair; the remaining kkg points are
+                            ' still tried.
                             If e(1) < areamax Or e(2) < areamax Then
-                                Exit For
+                                Continue For
                             End If
 
                             ' rdis is the squared distance returned by VectorCalG.
@@ -522,7 +525,9 @@ Public Class Th2DCal3
         Call TimConv(sumsuub, tdateval)     'hh:mn:ss に変換
         tmpa = "残り " + sumsuub
         g.Clear(System.Drawing.Color.White)                    ' 表示消去
-        g.DrawString(tmpa, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)    ' PictureBoxに文字列を出力
+        Dim f As New Font("ＭＳ ゴシック", 9)
+        g.DrawString(tmpa, f, Brushes.Black, 1, 1)    ' PictureBoxに文字列を出力
+        f.Dispose()
         g.Dispose()                ' Graphics オブジェクトの解放
     End Sub
     Private Sub ResFile1U()
@@ -1455,6 +1460,8 @@ Public Class Th2DCal3
             Th2DCom.Kfinish = 1
         End If
         g.Dispose()                ' Graphics オブジェクトの解放
+        f.Dispose()
+        brs.Dispose()
         Me.Close()
     End Sub
 End Class

@@ -493,21 +493,22 @@ Public Class Th2DCal4
 
                     For i = 1 To Th2DCom.Ngaus
                         ts1 = Th2DCom.PosGaus(i)
-                        SideJacob(i, ds)
                         ' VectorCalc moves Shape, Ds, XG(i) and YG(i) to the point
-                        ' PosGaus(i)+0.01. TG(i) keeps the value set by SideJacob.
+                        ' PosGaus(i)+0.01, so SideJacob comes after it and sets them, and TG(i),
+                        ' at the Gauss point. Likewise VectorCalc(1) and SideJacob2 below.
                         Call VectorCalc(0, i, vd1) ''左側
+                        SideJacob(i, ds)
                         For i2 = 1 To Th2DCom.Ngaus
                             ts2 = Th2DCom.PosGaus(i2)
-                            SideJacob2(i2, ds2)
                             Call VectorCalc(1, i2, vd2) ''右側
+                            SideJacob2(i2, ds2)
                             Call VectorCalG(i, i2, sigma, tb1)
                             Ria(1) = vd1(1) * tb1(1) + vd1(2) * tb1(2)
                             Ria(2) = -(vd2(1) * tb1(1) + vd2(2) * tb1(2))
                             ' Skips point pairs that face away from each other or nearly graze.
-                            ' minview is cos(1.5533 rad), about 0.0175. Exit For leaves only the
-                            ' inner i2 loop, so the next Gauss point of side 1 is still tried.
-                            If (Ria(1) < minview Or Ria(2) < minview) Then Exit For
+                            ' minview is cos(1.5533 rad), about 0.0175. Continue For skips only
+                            ' this pair, so the later Gauss points of side 2 are still tried.
+                            If (Ria(1) < minview Or Ria(2) < minview) Then Continue For
                             ' sigma still holds the squared distance from VectorCalG at this
                             ' point. It is overwritten on the next line with the linearised
                             ' radiation coefficient, so these two lines must stay in this order.
@@ -639,7 +640,9 @@ Public Class Th2DCal4
         Call TimConv(idsp, remasec)
         tima = "残り " & idsp
         gr.Clear(Color.White)
-        gr.DrawString(tima, New Font("ＭＳ ゴシック", 9), Brushes.Black, 1, 1)
+        Dim fo As New Font("ＭＳ ゴシック", 9)
+        gr.DrawString(tima, fo, Brushes.Black, 1, 1)
+        fo.Dispose()
         gr.Dispose()
     End Sub
     Private Sub ResFile1U()
@@ -1547,6 +1550,8 @@ Public Class Th2DCal4
             Th2DCom.Kfinish = 1
         End If
         gr.Dispose()
+        fo.Dispose()
+        br.Dispose()
         Me.Close()
     End Sub
 
