@@ -11,8 +11,9 @@ Public Class Th2DPos1
     Dim Res As String
 
     ''' <summary>
-    ''' The returned range always comes from the min/max section at the end of the file. Any range
-    ''' found while skipping is overwritten there.
+    ''' The returned range comes from the min/max section at the end of the file, which overwrites
+    ''' any range found while skipping. A file without that section keeps that range (0 to 0 for a
+    ''' transient file).
     ''' </summary>
     Private Sub CfileInputU(ByVal fxx As String, ByRef temp1 As Single, ByRef temp2 As Single)
         Dim i, j, k, ns, ncs, nce, id, jj, ncstmax As Integer
@@ -92,7 +93,12 @@ Public Class Th2DPos1
         '温度データの最大値と最小値の位置をリード
         Do
             cx = sr.ReadLine()
-        Loop Until cx = "＜最低・最高温度データ＞"
+        Loop Until cx Is Nothing OrElse cx = "＜最低・最高温度データ＞"
+        If cx Is Nothing Then
+            sr.Close()
+            MsgBox("最低・最高温度データがありません！", , "データエラー")
+            Exit Sub
+        End If
         cx = sr.ReadLine()       '見出し行
         Res = cx
         For i = 1 To 2

@@ -14,10 +14,15 @@ Public Class Th2DPost
         Title = MyStream.ReadLine
         CalcRes = Title
         ' Skips ahead to the min/max temperature marker. CalcRes then keeps the title, the marker
-        ' and the three lines after it.
+        ' and the three lines after it. A file that ends without the marker is refused.
         Do
             Str0 = MyStream.ReadLine
-        Loop While Str0 <> "＜最低・最高温度データ＞"
+        Loop While Str0 IsNot Nothing AndAlso Str0 <> "＜最低・最高温度データ＞"
+        If Str0 Is Nothing Then
+            MyStream.Close()
+            MsgBox("最低・最高温度データがありません！", , "データエラー")
+            Exit Sub
+        End If
         CalcRes = CalcRes & Cr & Str0
         For i = 1 To 3
             Str0 = MyStream.ReadLine

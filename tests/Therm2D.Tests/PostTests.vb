@@ -7,8 +7,8 @@ Public Class PostTests
     Implements IDisposable
 
     ''' <summary>Takes a copy of the model (square.dat unless named), opens 後処理 with the menu item
-    ''' that click presses, gives it data/name as the result file, presses 設定 and returns the
-    ''' model's path.</summary>
+    ''' that click presses, gives it data/name (or name itself when it is a full path) as the result
+    ''' file, presses 設定 and returns the model's path.</summary>
     Private Function Post(click As Action(Of Th2DMenu), name As String, Optional model As String = "square.dat") As String
         Fm = Data.Copy(model)
         Dim menu As New Th2DMenu
@@ -81,6 +81,28 @@ Public Class PostTests
         Post(Sub(m) m.MenuPostKD.PerformClick(), "square.rep")
         Assert.Contains("TempMax,     100,                3", Ui.Seen.Single())
         Assert.Contains("TempMax,     100,                3", Clipboard.GetText())
+    End Sub
+
+    ''' <summary>Runs the job that click opens on a copy of square.rep cut off before its min/max
+    ''' section, and checks that the job says so.</summary>
+    Private Sub PostWithoutMinMax(click As Action(Of Th2DMenu))
+        Dim cut = Data.Copy("square.rep")
+        Dim lines = File.ReadAllLines(cut)
+        File.WriteAllLines(cut, lines.Take(lines.Length - 5))
+        Ui.Expect()
+        Post(click, cut)
+        Assert.Equal({"データエラー: 最低・最高温度データがありません！"}, Ui.Seen)
+    End Sub
+
+    <Fact>
+    Sub KeyValuesRefuseFileWithoutMinMax()
+        PostWithoutMinMax(Sub(m) m.MenuPostKD.PerformClick())
+    End Sub
+
+    <Fact>
+    Sub ContourSetupTakesFileWithoutMinMax()
+        PostWithoutMinMax(Sub(m) m.MenuContour.PerformClick())
+        Assert.Equal("温度範囲は 0～ 100", Opened(Of Th2DPos1)().Label3.Text)
     End Sub
 
     <Fact>
