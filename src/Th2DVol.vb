@@ -213,7 +213,18 @@ Public Class Th2DVol
             KfileOK = 0 : smsg = "入力データファイルを読み込めません！"
             MsgBox(smsg, 0, "ファイルエラー") : Exit Sub
         End If
+        ' The report file is opened once here, so an empty or unwritable name is refused before
+        ' the calculation and the form stays open.
+        Try
+            Dim outFile As New System.IO.StreamWriter(Fz)
+            outFile.Close()
+        Catch ex As Exception
+            Label2.Visible = False : smsg = "計算結果ファイルが開けません！"
+            MsgBox(smsg, 0, "オープンエラー") : Exit Sub
+        End Try
 
+        ' CalcExe pumps messages, so a second press would run it again inside the first.
+        Button1.Enabled = False
         CalcExe()
         smsg = "計算が終了しました。"
         smsg = smsg & Cr & "材料番号、体積"

@@ -145,6 +145,20 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Sub VolumeRefusesEmptyReportName()
+        Fm = Data.Copy("twomat.dat")
+        Dim menu As New Th2DMenu
+        menu.Show()
+        menu.MenuVolume.PerformClick()
+        Dim vol = Application.OpenForms.OfType(Of Th2DVol)().Single()
+        vol.TextBox2.Text = ""
+        Ui.Expect()
+        vol.Button1.PerformClick()
+        Assert.Equal({"オープンエラー: 計算結果ファイルが開けません！"}, Ui.Seen)
+        Assert.False(vol.IsDisposed)
+    End Sub
+
+    <Fact>
     Sub EndWarnsAboutUnsavedData()
         Dim menu As New Th2DMenu
         menu.Show()
