@@ -1830,7 +1830,7 @@ Partial Public Class Th2DPos2
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, _
                ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-        Dim ix, ic As Integer
+        Dim ix As Integer
 
         If (e.Button = MouseButtons.Left) Then
 
@@ -1849,18 +1849,6 @@ Partial Public Class Th2DPos2
                         Ymb = e.Y
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
-
-                        If (Xmouse(1) > Xmouse(2)) Then
-                            ic = Xmouse(1)
-                            Xmouse(1) = Xmouse(2)
-                            Xmouse(2) = ic
-                        End If
-
-                        If (Ymouse(1) > Ymouse(2)) Then
-                            ic = Ymouse(1)
-                            Ymouse(1) = Ymouse(2)
-                            Ymouse(2) = ic
-                        End If
 
                         XYfocus.X = Xmouse(1)
                         XYfocus.Y = Ymouse(1)
@@ -1925,10 +1913,11 @@ Partial Public Class Th2DPos2
 
             ic = 0
             Call DrawFocusRect(gr)
-            vc1 = Xmouse(1)
-            vc2 = Ymouse(1)
-            vc3 = Xmouse(2)
-            vc4 = Ymouse(2)
+            ' Xmouse(1), Ymouse(1) keep the press point, so the corners are ordered here.
+            vc1 = Math.Min(Xmouse(1), Xmouse(2))
+            vc2 = Math.Min(Ymouse(1), Ymouse(2))
+            vc3 = Math.Max(Xmouse(1), Xmouse(2))
+            vc4 = Math.Max(Ymouse(1), Ymouse(2))
 
             Dim ist As Integer
             ist = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")

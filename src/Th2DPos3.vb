@@ -1978,8 +1978,6 @@ L010:
 
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-        Dim k As Integer
-
         ' 作図エリアでのマウスの移動処理
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If e.X <> Xmb Or e.Y <> Ymb Then
@@ -1999,20 +1997,6 @@ L010:
 
                         Th2DCom.Xmouse(2) = Xmb
                         Th2DCom.Ymouse(2) = Ymb
-                        ' The corners are kept ordered with Xmouse(1), Ymouse(1) at top-left. The
-                        ' Integer temporary is exact because mouse positions are whole pixels.
-                        If Th2DCom.Xmouse(1) > Th2DCom.Xmouse(2) Then
-                            ' 格納値逆順の場合は入れ替え
-                            k = Th2DCom.Xmouse(1)
-                            Th2DCom.Xmouse(1) = Th2DCom.Xmouse(2)
-                            Th2DCom.Xmouse(2) = k
-                        End If
-                        If Th2DCom.Ymouse(1) > Th2DCom.Ymouse(2) Then
-                            ' 格納値逆順の場合は入れ替え
-                            k = Th2DCom.Ymouse(1)
-                            Th2DCom.Ymouse(1) = Th2DCom.Ymouse(2)
-                            Th2DCom.Ymouse(2) = k
-                        End If
 
                         XYfocus.X = Th2DCom.Xmouse(1)
                         XYfocus.Y = Th2DCom.Ymouse(1)
@@ -2041,10 +2025,11 @@ L010:
 
         Th2DCom.DrawFocusRect(Gx)
 
-        x1 = Th2DCom.Xmouse(1)
-        y1 = Th2DCom.Ymouse(1)
-        x2 = Th2DCom.Xmouse(2)
-        y2 = Th2DCom.Ymouse(2)
+        ' Xmouse(1), Ymouse(1) keep the press point, so the corners are ordered here.
+        x1 = Math.Min(Th2DCom.Xmouse(1), Th2DCom.Xmouse(2))
+        y1 = Math.Min(Th2DCom.Ymouse(1), Th2DCom.Ymouse(2))
+        x2 = Math.Max(Th2DCom.Xmouse(1), Th2DCom.Xmouse(2))
+        y2 = Math.Max(Th2DCom.Ymouse(1), Th2DCom.Ymouse(2))
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' マウス左クリック

@@ -56,6 +56,30 @@ Public Class PostTests
         Assert.Equal(45.02F, Tu(2))
     End Sub
 
+    ''' <summary>Opens the plot window T of the job that click opens on the result file name, drags
+    ''' a frame with the left button on its picture from below right of the square to above left of
+    ''' it in two moves, raising the handlers as a user's press, moves and release do, and checks
+    ''' that the zoom asked for takes the element.</summary>
+    Private Sub DragUpAndLeftOverSquare(Of T As Form)(click As Action(Of Th2DMenu), name As String)
+        Post(click, name)
+        Opened(Of Th2DPos1)().Button1.PerformClick()
+        Dim form = Opened(Of T)()
+        Ui.Expect(Press("Yes"))
+        For Each s In {("PictureBox1_MouseDown", 1.03F, -0.03F), ("PictureBox1_MouseMove", 0.5F, 0.5F),
+                       ("PictureBox1_MouseMove", -0.03F, 1.03F), ("PictureBox1_MouseUp", -0.03F, 1.03F)}
+            Dim x = s.Item2, y = s.Item3
+            XYCalc2(Kaxis, x, y)
+            Dim args = New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0)
+            form.GetType().GetMethod(s.Item1, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, args})
+        Next
+        Assert.Equal({"画像の拡大: 選択領域を拡大しますか？"}, Ui.Seen)
+    End Sub
+
+    <Fact>
+    Sub ContourZoomsFrameDraggedUpAndLeft()
+        DragUpAndLeftOverSquare(Of Th2DPos2)(Sub(m) m.MenuContour.PerformClick(), "square.rep")
+    End Sub
+
     <Fact>
     Sub SlideShowSavesOneJpegPerTime()
         Dim model = Post(Sub(m) m.MenuContourS.PerformClick(), "square-t.rep")
@@ -73,6 +97,11 @@ Public Class PostTests
         Dim first = ColourAt(Drawing.Image.FromFile(frames(0)), 0.9F)
         Dim last = ColourAt(Drawing.Image.FromFile(frames(4)), 0.9F)
         Assert.True(first.B > first.R And last.R > last.B, first.ToString() & last.ToString())
+    End Sub
+
+    <Fact>
+    Sub SlideShowZoomsFrameDraggedUpAndLeft()
+        DragUpAndLeftOverSquare(Of Th2DPos3)(Sub(m) m.MenuContourS.PerformClick(), "square-t.rep")
     End Sub
 
     <Fact>
