@@ -1353,8 +1353,8 @@ Partial Public Class Th2DPos2
     End Sub
     ''' <summary>
     ''' The previous line has two points and the current one passes through a vertex. This fills
-    ''' between them, then drops one duplicate vertex entry so the current line keeps two entries
-    ''' sorted by edge number.
+    ''' between them, then drops the duplicate vertex entry on the edge the previous line also cut
+    ''' (Ksnumb(j2)), so the current line keeps two entries sorted by edge number.
     ''' </summary>
     Private Sub QuadRangle4(ByRef gr As Graphics, ByVal colorx As Color)
 
@@ -1383,7 +1383,7 @@ Partial Public Class Th2DPos2
             gr.DrawLine(pen1, Xside(1), Yside(1), Xside(3), Yside(3))
         End If
 
-        If (j2 = Ksnum(1)) Then
+        If (Ksnumb(j2) = Ksnum(1)) Then
             j = 1
         Else
             j = 2

@@ -1633,8 +1633,8 @@ L010:
     ''' <summary>
     ''' Band between the previous two crossings and a level that runs through a vertex and the
     ''' opposite edge. The previous points are ordered so that the one on Ksnum(3)'s edge follows
-    ''' Xside(3). Afterwards one of the first two entries is removed and the order restored, leaving
-    ''' two crossings for the next level.
+    ''' Xside(3). Afterwards the one of the first two entries on the previous line's other edge
+    ''' (Ksnumb(k2)) is removed and the order restored, leaving two crossings for the next level.
     ''' </summary>
     Private Sub QuadRangle4(ByRef gr As Graphics, ByVal colorx As System.Drawing.Color)
         Dim i, j, k1, k2 As Integer
@@ -1662,7 +1662,7 @@ L010:
             gr.DrawLine(Pen_x, Xside(1), Yside(1), Xside(3), Yside(3))
         End If
 
-        If k2 = Ksnum(1) Then
+        If Ksnumb(k2) = Ksnum(1) Then
             j = 1
         Else
             j = 2
