@@ -47,7 +47,7 @@ Public Class Th2DPos5
 
         Y = JGra(0)
         For I = 1 To NPgraph
-            Y = Y & "、" & JGra(I)
+            Y = Y & "," & JGra(I)
         Next I
         GR.WriteLine(Y)
 

@@ -146,7 +146,7 @@ Public Class PostTests
         nodes.Button1.PerformClick()
         Assert.Equal({"計算終了: グラフデータをファイル出力しました。"}, Ui.Seen)
         Dim lines = File.ReadAllLines(Path.ChangeExtension(model, Nothing) & "-Graph.txt")
-        Assert.Equal({"時間、節点2", " 0,   0", " .25,   44.73", " .5,   49.77", " .75,   50.03", " 1,   50", "END"},
+        Assert.Equal({"時間,節点2", " 0,   0", " .25,   44.73", " .5,   49.77", " .75,   50.03", " 1,   50", "END"},
                      lines.Skip(6))
     End Sub
 
