@@ -70,7 +70,9 @@ Partial Public Class Th2DPos2
 
         Dim k As Integer
 
-        ' Shows every element again; InitFlag = 0 recomputes axes and range for the full model.
+        ' Shows every element again; InitFlag = 0 recomputes axes and range for the full model, and
+        ' KspecR = 0 undoes the zoom's -1 so the centre line shows again.
+        KspecR = 0
         KE1 = 1
         KE2 = Nelem
         For k = 1 To Nelem

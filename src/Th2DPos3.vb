@@ -36,10 +36,11 @@ Public Class Th2DPos3
     End Sub
 
     ''' <summary>
-    ''' Resets the view to all elements, undoing a zoom.
+    ''' Resets the view to all elements, undoing a zoom (KspecR = 0 lets the centre line show again).
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim i As Integer
+        KspecR = 0
         Th2DCom.KE1 = 1
         Th2DCom.KE2 = Th2DCom.Nelem
         For i = 1 To Th2DCom.Nelem
