@@ -1507,7 +1507,7 @@ Partial Public Class Th2DPos2
     Private Sub SpecPointDisp(ByRef gr As Graphics)
 
         Dim k, ks, js, iv As Integer
-        Dim xa, ya, yc, zx, zc, xc As Single
+        Dim xa, ya, yc, zx, xc As Single
         Dim x1, y1, x2, y2, r2 As Single
         Dim sNum As String
 
@@ -1609,7 +1609,7 @@ Partial Public Class Th2DPos2
 
                 x1 = xd(k) - r2
                 If (Xupper - x1 < 121) Then
-                    js = Len(Str(zc))
+                    js = Len(Str(zd(k)))
                     x2 = Xupper - 7 * (4 + js)
                     If (x2 < x1) Then
                         x1 = x2
