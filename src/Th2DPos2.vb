@@ -1808,6 +1808,8 @@ Partial Public Class Th2DPos2
                     If (e.X < PictureBox1.Width) And (e.Y < PictureBox1.Height) Then
                         Xm0 = e.X
                         Ym0 = e.Y
+                        Xm1 = e.X
+                        Ym1 = e.Y
                     End If
                 End If
 
