@@ -2045,8 +2045,8 @@ Partial Public Class Th2DPos2
         y = 40
 
         If (Mstat > 0) Then
-            ' The cycle and step line is printed only when Kstep > 1.
-            If (Kstep > 1) Then
+            ' The cycle and step line is printed for a cyclic run (Nstep > 1), as on screen.
+            If (Nstep > 1) Then
                 str = Lab4Buf
                 y = y + 20
                 gr.DrawString(str, font1, brush, 20, y)
