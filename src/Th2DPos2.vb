@@ -104,6 +104,7 @@ Partial Public Class Th2DPos2
 
         ' Drawing limits and the bitmap must follow the new picture box size before redrawing.
         Call DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
 
         Call InitDrawExe()
@@ -830,6 +831,7 @@ Partial Public Class Th2DPos2
 
                 End If
 
+                pen1.Dispose()
             Next j
 
         End If
@@ -1969,6 +1971,7 @@ Partial Public Class Th2DPos2
                 KspecR = -1
                 KmouseDrag = 0
                 InitFlag = 0
+                PicImage.Dispose()
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                 Call InitDrawExe()
             End If
@@ -2179,6 +2182,7 @@ Partial Public Class Th2DPos2
             ' InitFlag = 0 during this draw so axes and labels are rebuilt for the new size; pan
             ' and zoom are reset.
             InitFlag = 0
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             gr = Graphics.FromImage(PictureBox1.Image)

@@ -320,6 +320,8 @@ M100:
         ' that was never set.
         If Fx = "" Then
             MsgBox("保存ファイルが設定されていませｎ！", MsgBoxStyle.OkOnly, "保存ファイルエラー")
+            g.Dispose()
+            ImageOut.Dispose()
             Exit Sub
         End If
         Th2DCom.FileName(Fx, fb)
@@ -396,6 +398,7 @@ M100:
 
         ' オブジェクト破棄
         g.Dispose()
+        ImageOut.Dispose()
 M100:
         Exit Sub
     End Sub
@@ -425,6 +428,7 @@ M100:
         ' new size.
         DrawAreaSet()
         ' 描画前にＢｉｔｍａｐをクリア
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
     End Sub
@@ -1137,6 +1141,7 @@ L010:
                     End If
                 End If
 
+                Pen_x.Dispose()
             Next
         End If
 
@@ -2069,6 +2074,7 @@ L010:
                 KspecR = -1
                 KmouseDrag = 0
                 ' 描画前にＢｉｔｍａｐをクリア
+                PicImage.Dispose()
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                 InitDrawExe()
             End If
@@ -2180,6 +2186,7 @@ L010:
             InitFlag = 0
 
             ' Graphics用のBitmap作成
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim g As Graphics = Graphics.FromImage(PictureBox1.Image)
