@@ -70,7 +70,9 @@ Partial Public Class Th2DPos2
 
         Dim k As Integer
 
-        ' Shows every element again; InitFlag = 0 recomputes axes and range for the full model.
+        ' Shows every element again; InitFlag = 0 recomputes axes and range for the full model, and
+        ' KspecR = 0 undoes the zoom's -1 so the centre line shows again.
+        KspecR = 0
         KE1 = 1
         KE2 = Nelem
         For k = 1 To Nelem
@@ -102,6 +104,7 @@ Partial Public Class Th2DPos2
 
         ' Drawing limits and the bitmap must follow the new picture box size before redrawing.
         Call DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
 
         Call InitDrawExe()
@@ -828,6 +831,7 @@ Partial Public Class Th2DPos2
 
                 End If
 
+                pen1.Dispose()
             Next j
 
         End If
@@ -1353,8 +1357,8 @@ Partial Public Class Th2DPos2
     End Sub
     ''' <summary>
     ''' The previous line has two points and the current one passes through a vertex. This fills
-    ''' between them, then drops one duplicate vertex entry so the current line keeps two entries
-    ''' sorted by edge number.
+    ''' between them, then drops the duplicate vertex entry on the edge the previous line also cut
+    ''' (Ksnumb(j2)), so the current line keeps two entries sorted by edge number.
     ''' </summary>
     Private Sub QuadRangle4(ByRef gr As Graphics, ByVal colorx As Color)
 
@@ -1383,7 +1387,7 @@ Partial Public Class Th2DPos2
             gr.DrawLine(pen1, Xside(1), Yside(1), Xside(3), Yside(3))
         End If
 
-        If (j2 = Ksnum(1)) Then
+        If (Ksnumb(j2) = Ksnum(1)) Then
             j = 1
         Else
             j = 2
@@ -1505,7 +1509,7 @@ Partial Public Class Th2DPos2
     Private Sub SpecPointDisp(ByRef gr As Graphics)
 
         Dim k, ks, js, iv As Integer
-        Dim xa, ya, yc, zx, zc, xc As Single
+        Dim xa, ya, yc, zx, xc As Single
         Dim x1, y1, x2, y2, r2 As Single
         Dim sNum As String
 
@@ -1607,7 +1611,7 @@ Partial Public Class Th2DPos2
 
                 x1 = xd(k) - r2
                 If (Xupper - x1 < 121) Then
-                    js = Len(Str(zc))
+                    js = Len(Str(zd(k)))
                     x2 = Xupper - 7 * (4 + js)
                     If (x2 < x1) Then
                         x1 = x2
@@ -1806,6 +1810,8 @@ Partial Public Class Th2DPos2
                     If (e.X < PictureBox1.Width) And (e.Y < PictureBox1.Height) Then
                         Xm0 = e.X
                         Ym0 = e.Y
+                        Xm1 = e.X
+                        Ym1 = e.Y
                     End If
                 End If
 
@@ -1830,7 +1836,7 @@ Partial Public Class Th2DPos2
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, _
                ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-        Dim ix, ic As Integer
+        Dim ix As Integer
 
         If (e.Button = MouseButtons.Left) Then
 
@@ -1849,18 +1855,6 @@ Partial Public Class Th2DPos2
                         Ymb = e.Y
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
-
-                        If (Xmouse(1) > Xmouse(2)) Then
-                            ic = Xmouse(1)
-                            Xmouse(1) = Xmouse(2)
-                            Xmouse(2) = ic
-                        End If
-
-                        If (Ymouse(1) > Ymouse(2)) Then
-                            ic = Ymouse(1)
-                            Ymouse(1) = Ymouse(2)
-                            Ymouse(2) = ic
-                        End If
 
                         XYfocus.X = Xmouse(1)
                         XYfocus.Y = Ymouse(1)
@@ -1925,10 +1919,11 @@ Partial Public Class Th2DPos2
 
             ic = 0
             Call DrawFocusRect(gr)
-            vc1 = Xmouse(1)
-            vc2 = Ymouse(1)
-            vc3 = Xmouse(2)
-            vc4 = Ymouse(2)
+            ' Xmouse(1), Ymouse(1) keep the press point, so the corners are ordered here.
+            vc1 = Math.Min(Xmouse(1), Xmouse(2))
+            vc2 = Math.Min(Ymouse(1), Ymouse(2))
+            vc3 = Math.Max(Xmouse(1), Xmouse(2))
+            vc4 = Math.Max(Ymouse(1), Ymouse(2))
 
             Dim ist As Integer
             ist = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")
@@ -1976,6 +1971,7 @@ Partial Public Class Th2DPos2
                 KspecR = -1
                 KmouseDrag = 0
                 InitFlag = 0
+                PicImage.Dispose()
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                 Call InitDrawExe()
             End If
@@ -2052,8 +2048,8 @@ Partial Public Class Th2DPos2
         y = 40
 
         If (Mstat > 0) Then
-            ' The cycle and step line is printed only when Kstep > 1.
-            If (Kstep > 1) Then
+            ' The cycle and step line is printed for a cyclic run (Nstep > 1), as on screen.
+            If (Nstep > 1) Then
                 str = Lab4Buf
                 y = y + 20
                 gr.DrawString(str, font1, brush, 20, y)
@@ -2186,6 +2182,7 @@ Partial Public Class Th2DPos2
             ' InitFlag = 0 during this draw so axes and labels are rebuilt for the new size; pan
             ' and zoom are reset.
             InitFlag = 0
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             gr = Graphics.FromImage(PictureBox1.Image)

@@ -36,10 +36,11 @@ Public Class Th2DPos3
     End Sub
 
     ''' <summary>
-    ''' Resets the view to all elements, undoing a zoom.
+    ''' Resets the view to all elements, undoing a zoom (KspecR = 0 lets the centre line show again).
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim i As Integer
+        KspecR = 0
         Th2DCom.KE1 = 1
         Th2DCom.KE2 = Th2DCom.Nelem
         For i = 1 To Th2DCom.Nelem
@@ -319,6 +320,8 @@ M100:
         ' that was never set.
         If Fx = "" Then
             MsgBox("保存ファイルが設定されていませｎ！", MsgBoxStyle.OkOnly, "保存ファイルエラー")
+            g.Dispose()
+            ImageOut.Dispose()
             Exit Sub
         End If
         Th2DCom.FileName(Fx, fb)
@@ -395,6 +398,7 @@ M100:
 
         ' オブジェクト破棄
         g.Dispose()
+        ImageOut.Dispose()
 M100:
         Exit Sub
     End Sub
@@ -424,6 +428,7 @@ M100:
         ' new size.
         DrawAreaSet()
         ' 描画前にＢｉｔｍａｐをクリア
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
     End Sub
@@ -1136,6 +1141,7 @@ L010:
                     End If
                 End If
 
+                Pen_x.Dispose()
             Next
         End If
 
@@ -1633,8 +1639,8 @@ L010:
     ''' <summary>
     ''' Band between the previous two crossings and a level that runs through a vertex and the
     ''' opposite edge. The previous points are ordered so that the one on Ksnum(3)'s edge follows
-    ''' Xside(3). Afterwards one of the first two entries is removed and the order restored, leaving
-    ''' two crossings for the next level.
+    ''' Xside(3). Afterwards the one of the first two entries on the previous line's other edge
+    ''' (Ksnumb(k2)) is removed and the order restored, leaving two crossings for the next level.
     ''' </summary>
     Private Sub QuadRangle4(ByRef gr As Graphics, ByVal colorx As System.Drawing.Color)
         Dim i, j, k1, k2 As Integer
@@ -1662,7 +1668,7 @@ L010:
             gr.DrawLine(Pen_x, Xside(1), Yside(1), Xside(3), Yside(3))
         End If
 
-        If k2 = Ksnum(1) Then
+        If Ksnumb(k2) = Ksnum(1) Then
             j = 1
         Else
             j = 2
@@ -1978,8 +1984,6 @@ L010:
 
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-        Dim k As Integer
-
         ' 作図エリアでのマウスの移動処理
         If e.Button = Windows.Forms.MouseButtons.Left Then
             If e.X <> Xmb Or e.Y <> Ymb Then
@@ -1999,20 +2003,6 @@ L010:
 
                         Th2DCom.Xmouse(2) = Xmb
                         Th2DCom.Ymouse(2) = Ymb
-                        ' The corners are kept ordered with Xmouse(1), Ymouse(1) at top-left. The
-                        ' Integer temporary is exact because mouse positions are whole pixels.
-                        If Th2DCom.Xmouse(1) > Th2DCom.Xmouse(2) Then
-                            ' 格納値逆順の場合は入れ替え
-                            k = Th2DCom.Xmouse(1)
-                            Th2DCom.Xmouse(1) = Th2DCom.Xmouse(2)
-                            Th2DCom.Xmouse(2) = k
-                        End If
-                        If Th2DCom.Ymouse(1) > Th2DCom.Ymouse(2) Then
-                            ' 格納値逆順の場合は入れ替え
-                            k = Th2DCom.Ymouse(1)
-                            Th2DCom.Ymouse(1) = Th2DCom.Ymouse(2)
-                            Th2DCom.Ymouse(2) = k
-                        End If
 
                         XYfocus.X = Th2DCom.Xmouse(1)
                         XYfocus.Y = Th2DCom.Ymouse(1)
@@ -2041,10 +2031,11 @@ L010:
 
         Th2DCom.DrawFocusRect(Gx)
 
-        x1 = Th2DCom.Xmouse(1)
-        y1 = Th2DCom.Ymouse(1)
-        x2 = Th2DCom.Xmouse(2)
-        y2 = Th2DCom.Ymouse(2)
+        ' Xmouse(1), Ymouse(1) keep the press point, so the corners are ordered here.
+        x1 = Math.Min(Th2DCom.Xmouse(1), Th2DCom.Xmouse(2))
+        y1 = Math.Min(Th2DCom.Ymouse(1), Th2DCom.Ymouse(2))
+        x2 = Math.Max(Th2DCom.Xmouse(1), Th2DCom.Xmouse(2))
+        y2 = Math.Max(Th2DCom.Ymouse(1), Th2DCom.Ymouse(2))
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' マウス左クリック
@@ -2083,6 +2074,7 @@ L010:
                 KspecR = -1
                 KmouseDrag = 0
                 ' 描画前にＢｉｔｍａｐをクリア
+                PicImage.Dispose()
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                 InitDrawExe()
             End If
@@ -2194,6 +2186,7 @@ L010:
             InitFlag = 0
 
             ' Graphics用のBitmap作成
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim g As Graphics = Graphics.FromImage(PictureBox1.Image)

@@ -7,8 +7,8 @@ Public Class PostTests
     Implements IDisposable
 
     ''' <summary>Takes a copy of the model (square.dat unless named), opens 後処理 with the menu item
-    ''' that click presses, gives it data/name as the result file, presses 設定 and returns the
-    ''' model's path.</summary>
+    ''' that click presses, gives it data/name (or name itself when it is a full path) as the result
+    ''' file, presses 設定 and returns the model's path.</summary>
     Private Function Post(click As Action(Of Th2DMenu), name As String, Optional model As String = "square.dat") As String
         Fm = Data.Copy(model)
         Dim menu As New Th2DMenu
@@ -56,6 +56,30 @@ Public Class PostTests
         Assert.Equal(45.02F, Tu(2))
     End Sub
 
+    ''' <summary>Opens the plot window T of the job that click opens on the result file name, drags
+    ''' a frame with the left button on its picture from below right of the square to above left of
+    ''' it in two moves, raising the handlers as a user's press, moves and release do, and checks
+    ''' that the zoom asked for takes the element.</summary>
+    Private Sub DragUpAndLeftOverSquare(Of T As Form)(click As Action(Of Th2DMenu), name As String)
+        Post(click, name)
+        Opened(Of Th2DPos1)().Button1.PerformClick()
+        Dim form = Opened(Of T)()
+        Ui.Expect(Press("Yes"))
+        For Each s In {("PictureBox1_MouseDown", 1.03F, -0.03F), ("PictureBox1_MouseMove", 0.5F, 0.5F),
+                       ("PictureBox1_MouseMove", -0.03F, 1.03F), ("PictureBox1_MouseUp", -0.03F, 1.03F)}
+            Dim x = s.Item2, y = s.Item3
+            XYCalc2(Kaxis, x, y)
+            Dim args = New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0)
+            form.GetType().GetMethod(s.Item1, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, args})
+        Next
+        Assert.Equal({"画像の拡大: 選択領域を拡大しますか？"}, Ui.Seen)
+    End Sub
+
+    <Fact>
+    Sub ContourZoomsFrameDraggedUpAndLeft()
+        DragUpAndLeftOverSquare(Of Th2DPos2)(Sub(m) m.MenuContour.PerformClick(), "square.rep")
+    End Sub
+
     <Fact>
     Sub SlideShowSavesOneJpegPerTime()
         Dim model = Post(Sub(m) m.MenuContourS.PerformClick(), "square-t.rep")
@@ -76,11 +100,38 @@ Public Class PostTests
     End Sub
 
     <Fact>
+    Sub SlideShowZoomsFrameDraggedUpAndLeft()
+        DragUpAndLeftOverSquare(Of Th2DPos3)(Sub(m) m.MenuContourS.PerformClick(), "square-t.rep")
+    End Sub
+
+    <Fact>
     Sub KeyValuesShownAndCopied()
         Ui.Expect(Press("Yes"))
         Post(Sub(m) m.MenuPostKD.PerformClick(), "square.rep")
         Assert.Contains("TempMax,     100,                3", Ui.Seen.Single())
         Assert.Contains("TempMax,     100,                3", Clipboard.GetText())
+    End Sub
+
+    ''' <summary>Runs the job that click opens on a copy of square.rep cut off before its min/max
+    ''' section, and checks that the job says so.</summary>
+    Private Sub PostWithoutMinMax(click As Action(Of Th2DMenu))
+        Dim cut = Data.Copy("square.rep")
+        Dim lines = File.ReadAllLines(cut)
+        File.WriteAllLines(cut, lines.Take(lines.Length - 5))
+        Ui.Expect()
+        Post(click, cut)
+        Assert.Equal({"データエラー: 最低・最高温度データがありません！"}, Ui.Seen)
+    End Sub
+
+    <Fact>
+    Sub KeyValuesRefuseFileWithoutMinMax()
+        PostWithoutMinMax(Sub(m) m.MenuPostKD.PerformClick())
+    End Sub
+
+    <Fact>
+    Sub ContourSetupTakesFileWithoutMinMax()
+        PostWithoutMinMax(Sub(m) m.MenuContour.PerformClick())
+        Assert.Equal("温度範囲は 0～ 100", Opened(Of Th2DPos1)().Label3.Text)
     End Sub
 
     <Fact>
@@ -95,7 +146,7 @@ Public Class PostTests
         nodes.Button1.PerformClick()
         Assert.Equal({"計算終了: グラフデータをファイル出力しました。"}, Ui.Seen)
         Dim lines = File.ReadAllLines(Path.ChangeExtension(model, Nothing) & "-Graph.txt")
-        Assert.Equal({"時間、節点2", " 0,   0", " .25,   44.73", " .5,   49.77", " .75,   50.03", " 1,   50", "END"},
+        Assert.Equal({"時間,節点2", " 0,   0", " .25,   44.73", " .5,   49.77", " .75,   50.03", " 1,   50", "END"},
                      lines.Skip(6))
     End Sub
 
