@@ -213,8 +213,8 @@ Public Class Th2DVol
             KfileOK = 0 : smsg = "入力データファイルを読み込めません！"
             MsgBox(smsg, 0, "ファイルエラー") : Exit Sub
         End If
-        ' The report file is opened once here, so an empty or unwritable name is refused before
-        ' the calculation and the form stays open.
+        ' The report file is tried here as the input file is above, so an empty or unwritable
+        ' name is refused before the calculation and the form stays open.
         Try
             Dim outFile As New System.IO.StreamWriter(Fz)
             outFile.Close()
