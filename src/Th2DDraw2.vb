@@ -2036,10 +2036,10 @@ Public Class Th2DDraw2
             If (NumRn > NumRmax) Then
                 NumRmax = NumRn
             End If
-            ' jg is either NradG or NradG+1, so the first dimension covers the new group when one
-            ' is being created.
-            ReDim NumRad(jg), MemRad(jg, NumRmax, 3)
-            ReDim EpsRad(jg, NumRmax)
+            ' The first dimension keeps every group; the target group jg exceeds NradG only when a
+            ' new group is being created.
+            ReDim NumRad(Math.Max(jg, NradG)), MemRad(Math.Max(jg, NradG), NumRmax, 3)
+            ReDim EpsRad(Math.Max(jg, NradG), NumRmax)
 
 
             For jp = 1 To NradG
@@ -2224,6 +2224,11 @@ Public Class Th2DDraw2
                 jr = NradG
                 NradG = NradG + 1
                 Call RGdatAddG(jr)
+                ' RGdatAddG sizes the side slots to the longest kept group, which may have only one,
+                ' so empty sides are appended until the new group holds the two it is given below.
+                Do While NumRad(NradG) < 2
+                    Call RGdatAddG2(NradG, New Integer(3) {}, 0)
+                Loop
                 ' The new group's count is set to 2 whichever of member 1 or member 2 was filled
                 ' from the row.
                 NumRad(NradG) = 2

@@ -48,11 +48,32 @@ Public Class DrawEditTests
         Assert.Equal(2, MemRad(2, 1, 2))
     End Sub
 
-    ''' <summary>Reads two.dat and opens 構造の作画 with データ設定モード ticked.</summary>
-    Private Function OpenDrawing() As Th2DDraw
+    <Fact>
+    Sub CtrlDragAddsSidesToFirstOfTwoGroups()
+        ' group.dat has group 1 with one side; a right-click adds group 2.
+        Dim draw = OpenDrawing("group.dat")
+        Click(draw, MouseButtons.Right, 0.5, 0.5)
+        Dim grid = Choose("熱放射グループ")
+        Fill(grid, {"2", "1", "1", "2", "3", "0.8"})
+        Ui.Expect(Press("OK"))
+        grid.Button1.PerformClick()
+        Raise(draw, "KeyDown", New KeyEventArgs(Keys.ControlKey Or Keys.Control))
+        Click(draw, MouseButtons.Left, -0.05, 1.05)
+        Click(draw, MouseButtons.Left, 2.05, -0.05, "MouseMove", "MouseUp")
+        grid = Choose("熱放射グループ")
+        Fill(grid, {"1", "0.5"})
+        Ui.Expect(Press("OK"))
+        grid.Button1.PerformClick()
+        Assert.Equal(2, NradG)
+        Assert.Equal({6, 2}, {NumRad(1), NumRad(2)})
+    End Sub
+
+    ''' <summary>Reads the model (two.dat unless named) and opens 構造の作画 with データ設定モード
+    ''' ticked.</summary>
+    Private Function OpenDrawing(Optional name As String = "two.dat") As Th2DDraw
         Dim menu As New Th2DMenu
         menu.Show()
-        Ui.Expect(PickFile(Data.Copy("two.dat")))
+        Ui.Expect(PickFile(Data.Copy(name)))
         menu.MenuFile0.PerformClick()
         menu.MenuFile5.PerformClick()
         Dim draw = Application.OpenForms.OfType(Of Th2DDraw)().Single()
