@@ -840,6 +840,9 @@ Public Class Th2DDraw
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xmb = e.X
                     Ymb = e.Y
+                    ' Slot 0 keeps the press point for MouseMove.
+                    Th2DCom.Xmouse(0) = Xmb
+                    Th2DCom.Ymouse(0) = Ymb
                     Th2DCom.Xmouse(1) = Xmb
                     Th2DCom.Ymouse(1) = Ymb
                     KmouseDrag = 1
@@ -898,6 +901,10 @@ Public Class Th2DDraw
                         End If
                         Xmb = e.X
                         Ymb = e.Y
+                        ' The corners are ordered afresh from the press point on every move, so a
+                        ' drag up or to the left keeps its start corner.
+                        Th2DCom.Xmouse(1) = Th2DCom.Xmouse(0)
+                        Th2DCom.Ymouse(1) = Th2DCom.Ymouse(0)
                         Th2DCom.Xmouse(2) = Xmb
                         Th2DCom.Ymouse(2) = Ymb
                         If Th2DCom.Xmouse(1) > Th2DCom.Xmouse(2) Then
@@ -1109,7 +1116,7 @@ Public Class Th2DDraw
     End Sub
 
     Private Sub Th2DDraw_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Index 0..2; only slots 1 and 2 are used.
+        ' Index 0..2; slot 0 holds the press point of a left drag, slots 1 and 2 the corners.
         Th2DCom.Xmouse = New Single(2) {}
         Th2DCom.Ymouse = New Single(2) {}
         ReDim Th2DCom.KAppPoint(Th2DCom.Npoint)

@@ -35,6 +35,17 @@ Public Class DrawEditTests
     End Sub
 
     <Fact>
+    Sub DragUpLeftOverTwoMovesEnlargesItsRectangle()
+        ' From below right of element 2 to above left of it; element 1 is not wholly inside.
+        Dim draw = OpenDrawing()
+        Click(draw, MouseButtons.Left, 2.05, -0.05)
+        Click(draw, MouseButtons.Left, 1.5, 0.5, "MouseMove")
+        Ui.Expect(Press("Yes"))
+        Click(draw, MouseButtons.Left, 0.95, 1.05, "MouseMove", "MouseUp")
+        Assert.Equal({0, 1}, {KdrawElem(1), KdrawElem(2)})
+    End Sub
+
+    <Fact>
     Sub RightClickAddsSecondRadiationGroup()
         Dim draw = OpenDrawing()
         For g = 1 To 2
