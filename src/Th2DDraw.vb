@@ -840,11 +840,14 @@ Public Class Th2DDraw
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xmb = e.X
                     Ymb = e.Y
-                    ' Slot 0 keeps the press point for MouseMove.
+                    ' Slot 0 keeps the press point for MouseMove. Both corners start there, so a
+                    ' click without a drag gives an empty rectangle.
                     Th2DCom.Xmouse(0) = Xmb
                     Th2DCom.Ymouse(0) = Ymb
                     Th2DCom.Xmouse(1) = Xmb
                     Th2DCom.Ymouse(1) = Ymb
+                    Th2DCom.Xmouse(2) = Xmb
+                    Th2DCom.Ymouse(2) = Ymb
                     KmouseDrag = 1
                 End If
             Case MouseButtons.Middle

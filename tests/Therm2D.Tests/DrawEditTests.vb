@@ -46,6 +46,22 @@ Public Class DrawEditTests
     End Sub
 
     <Fact>
+    Sub ClickAfterDragEnlargesNothing()
+        ' A drag leaves its corners in model units; in millimetres, read as pixels, they fall
+        ' inside the picture. This drag's lower right corner reads as the pixel of (1500, -50),
+        ' so a rectangle from the click to that stale corner would hold element 1.
+        Dim draw = OpenDrawing("two-mm.dat")
+        Dim x As Single = 1500, y As Single = -50
+        XYCalc2(Kaxis, x, y)
+        Click(draw, MouseButtons.Left, -50, 1050)
+        Ui.Expect(Press("No"))
+        Click(draw, MouseButtons.Left, x, y, "MouseMove", "MouseUp")
+        Ui.Expect(Press("Yes"))
+        Click(draw, MouseButtons.Left, -50, 1050, "MouseDown", "MouseUp")
+        Assert.Equal({1, 1}, {KdrawElem(1), KdrawElem(2)})
+    End Sub
+
+    <Fact>
     Sub RightClickAddsSecondRadiationGroup()
         Dim draw = OpenDrawing()
         For g = 1 To 2
