@@ -857,6 +857,10 @@ Public Class Th2DDraw
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xm0 = e.X
                     Ym0 = e.Y
+                    ' The last drag point starts at the press, so a release without a drag pans
+                    ' nothing.
+                    Xm1 = e.X
+                    Ym1 = e.Y
                 End If
             Case MouseButtons.Right
                 ' ******************

@@ -62,6 +62,19 @@ Public Class DrawEditTests
     End Sub
 
     <Fact>
+    Sub MiddleClickAfterPanKeepsThePan()
+        ' A middle drag pans by 0.2 to the right and a middle click keeps that pan, so a
+        ' right-click where x = 1.1 was before the pan finds element 1.
+        Dim draw = OpenDrawing()
+        draw.CheckBox6.Checked = False
+        Click(draw, MouseButtons.Middle, 0.5, 0.5)
+        Click(draw, MouseButtons.Middle, 0.7, 0.5, "MouseMove", "MouseUp")
+        Click(draw, MouseButtons.Middle, 1.5, 0.5, "MouseDown", "MouseUp")
+        Click(draw, MouseButtons.Right, 1.1, 0.5)
+        Assert.Equal(1, KmouseElem)
+    End Sub
+
+    <Fact>
     Sub RightClickAddsSecondRadiationGroup()
         Dim draw = OpenDrawing()
         For g = 1 To 2
