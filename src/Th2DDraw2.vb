@@ -1542,7 +1542,6 @@ Public Class Th2DDraw2
                 If (KmouseElem = Kelemq(j)) Then
                     Ndata = Ndata + 1
                     KDset(Ndata) = j
-                    Exit For
                 End If
             Next
         End If
