@@ -109,6 +109,7 @@ Public Class Th2DDraw
         ' DrawAreaSet and the new bitmap must follow the resize, because both read the picture
         ' size. The axis range is kept.
         DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
     End Sub
@@ -543,6 +544,12 @@ Public Class Th2DDraw
                 gr.DrawString(LTrim(Th2DCom.NumMat(i)), fontf2, brushc2, Xcb, area)
             End If
         End If
+        fontf1.Dispose()
+        fontf2.Dispose()
+        fontf3.Dispose()
+        brushc1.Dispose()
+        brushc2.Dispose()
+        penc1.Dispose()
         ' *****************
         '   store the view
         ' *****************
@@ -1023,6 +1030,7 @@ Public Class Th2DDraw
                         Nstore = Nstore + 1
                         KmouseDrag = 0
                         InitFlag = 0
+                        PicImage.Dispose()
                         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                         Call InitDrawExe()
                     End If
@@ -1187,6 +1195,7 @@ Public Class Th2DDraw
             End If
             PictureBox1.Size = New Size(Me.ClientSize.Width - 216, Me.ClientSize.Height - 104)
             InitFlag = 0
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
