@@ -1184,9 +1184,10 @@ Public Class Th2DDraw
     End Sub
 
     Private Sub Th2DDraw_ResizeEnd(sender As Object, e As EventArgs) Handles MyBase.ResizeEnd
-        ' Resizing is ignored until the first draw. The form is held to at least 832 by 595, and
-        ' InitFlag 0 reframes the axes for the new size.
-        If InitFlag > 0 Then
+        ' Resizing is ignored until the first draw, and when the picture keeps its size (a move
+        ' also ends here). The form is held to at least 832 by 595, and InitFlag 0 reframes the
+        ' axes for the new size.
+        If InitFlag > 0 And PictureBox1.Size <> New Size(Me.ClientSize.Width - 216, Me.ClientSize.Height - 104) Then
             If Me.Width < 832 Then
                 Me.Width = 832
             End If
