@@ -109,6 +109,7 @@ Public Class Th2DDraw
         ' DrawAreaSet and the new bitmap must follow the resize, because both read the picture
         ' size. The axis range is kept.
         DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         InitDrawExe()
     End Sub
@@ -543,6 +544,12 @@ Public Class Th2DDraw
                 gr.DrawString(LTrim(Th2DCom.NumMat(i)), fontf2, brushc2, Xcb, area)
             End If
         End If
+        fontf1.Dispose()
+        fontf2.Dispose()
+        fontf3.Dispose()
+        brushc1.Dispose()
+        brushc2.Dispose()
+        penc1.Dispose()
         ' *****************
         '   store the view
         ' *****************
@@ -840,8 +847,14 @@ Public Class Th2DDraw
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xmb = e.X
                     Ymb = e.Y
+                    ' Slot 0 keeps the press point for MouseMove. Both corners start there, so a
+                    ' click without a drag gives an empty rectangle.
+                    Th2DCom.Xmouse(0) = Xmb
+                    Th2DCom.Ymouse(0) = Ymb
                     Th2DCom.Xmouse(1) = Xmb
                     Th2DCom.Ymouse(1) = Ymb
+                    Th2DCom.Xmouse(2) = Xmb
+                    Th2DCom.Ymouse(2) = Ymb
                     KmouseDrag = 1
                 End If
             Case MouseButtons.Middle
@@ -851,6 +864,10 @@ Public Class Th2DDraw
                 If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                     Xm0 = e.X
                     Ym0 = e.Y
+                    ' The last drag point starts at the press, so a release without a drag pans
+                    ' nothing.
+                    Xm1 = e.X
+                    Ym1 = e.Y
                 End If
             Case MouseButtons.Right
                 ' ******************
@@ -898,6 +915,10 @@ Public Class Th2DDraw
                         End If
                         Xmb = e.X
                         Ymb = e.Y
+                        ' The corners are ordered afresh from the press point on every move, so a
+                        ' drag up or to the left keeps its start corner.
+                        Th2DCom.Xmouse(1) = Th2DCom.Xmouse(0)
+                        Th2DCom.Ymouse(1) = Th2DCom.Ymouse(0)
                         Th2DCom.Xmouse(2) = Xmb
                         Th2DCom.Ymouse(2) = Ymb
                         If Th2DCom.Xmouse(1) > Th2DCom.Xmouse(2) Then
@@ -1009,6 +1030,7 @@ Public Class Th2DDraw
                         Nstore = Nstore + 1
                         KmouseDrag = 0
                         InitFlag = 0
+                        PicImage.Dispose()
                         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                         Call InitDrawExe()
                     End If
@@ -1109,7 +1131,7 @@ Public Class Th2DDraw
     End Sub
 
     Private Sub Th2DDraw_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Index 0..2; only slots 1 and 2 are used.
+        ' Index 0..2; slot 0 holds the press point of a left drag, slots 1 and 2 the corners.
         Th2DCom.Xmouse = New Single(2) {}
         Th2DCom.Ymouse = New Single(2) {}
         ReDim Th2DCom.KAppPoint(Th2DCom.Npoint)
@@ -1162,9 +1184,10 @@ Public Class Th2DDraw
     End Sub
 
     Private Sub Th2DDraw_ResizeEnd(sender As Object, e As EventArgs) Handles MyBase.ResizeEnd
-        ' Resizing is ignored until the first draw. The form is held to at least 832 by 595, and
-        ' InitFlag 0 reframes the axes for the new size.
-        If InitFlag > 0 Then
+        ' Resizing is ignored until the first draw, and when the picture keeps its size (a move
+        ' also ends here). The form is held to at least 832 by 595, and InitFlag 0 reframes the
+        ' axes for the new size.
+        If InitFlag > 0 And PictureBox1.Size <> New Size(Me.ClientSize.Width - 216, Me.ClientSize.Height - 104) Then
             If Me.Width < 832 Then
                 Me.Width = 832
             End If
@@ -1173,6 +1196,7 @@ Public Class Th2DDraw
             End If
             PictureBox1.Size = New Size(Me.ClientSize.Width - 216, Me.ClientSize.Height - 104)
             InitFlag = 0
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
