@@ -1799,8 +1799,14 @@ Partial Public Class Th2DPos2
                     If (e.X < PictureBox1.Width) And (e.Y < PictureBox1.Height) Then
                         Xmb = e.X
                         Ymb = e.Y
+                        ' Slot 0 keeps the press point for MouseMove. Both corners start there, so a
+                        ' click without a drag gives an empty rectangle.
+                        Xmouse(0) = Xmb
+                        Ymouse(0) = Ymb
                         Xmouse(1) = Xmb
                         Ymouse(1) = Ymb
+                        Xmouse(2) = Xmb
+                        Ymouse(2) = Ymb
                         KmouseDrag = 1
                     End If
                 End If
@@ -1836,7 +1842,7 @@ Partial Public Class Th2DPos2
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, _
                ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
 
-        Dim ix As Integer
+        Dim ix, ic As Integer
 
         If (e.Button = MouseButtons.Left) Then
 
@@ -1853,8 +1859,24 @@ Partial Public Class Th2DPos2
 
                         Xmb = e.X
                         Ymb = e.Y
+                        ' The corners are ordered afresh from the press point on every move, so a
+                        ' drag up or to the left keeps its start corner.
+                        Xmouse(1) = Xmouse(0)
+                        Ymouse(1) = Ymouse(0)
                         Xmouse(2) = Xmb
                         Ymouse(2) = Ymb
+
+                        If (Xmouse(1) > Xmouse(2)) Then
+                            ic = Xmouse(1)
+                            Xmouse(1) = Xmouse(2)
+                            Xmouse(2) = ic
+                        End If
+
+                        If (Ymouse(1) > Ymouse(2)) Then
+                            ic = Ymouse(1)
+                            Ymouse(1) = Ymouse(2)
+                            Ymouse(2) = ic
+                        End If
 
                         XYfocus.X = Xmouse(1)
                         XYfocus.Y = Ymouse(1)
@@ -1919,11 +1941,10 @@ Partial Public Class Th2DPos2
 
             ic = 0
             Call DrawFocusRect(gr)
-            ' Xmouse(1), Ymouse(1) keep the press point, so the corners are ordered here.
-            vc1 = Math.Min(Xmouse(1), Xmouse(2))
-            vc2 = Math.Min(Ymouse(1), Ymouse(2))
-            vc3 = Math.Max(Xmouse(1), Xmouse(2))
-            vc4 = Math.Max(Ymouse(1), Ymouse(2))
+            vc1 = Xmouse(1)
+            vc2 = Ymouse(1)
+            vc3 = Xmouse(2)
+            vc4 = Ymouse(2)
 
             Dim ist As Integer
             ist = MsgBox("選択領域を拡大しますか？", MsgBoxStyle.YesNo, "画像の拡大")

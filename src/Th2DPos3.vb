@@ -1973,8 +1973,14 @@ L010:
                     ' マウス左クリック
                     Xmb = e.X
                     Ymb = e.Y
+                    ' Slot 0 keeps the press point for MouseMove. Both corners start there, so a
+                    ' click without a drag gives an empty rectangle.
+                    Th2DCom.Xmouse(0) = Xmb
+                    Th2DCom.Ymouse(0) = Ymb
                     Th2DCom.Xmouse(1) = Xmb
                     Th2DCom.Ymouse(1) = Ymb
+                    Th2DCom.Xmouse(2) = Xmb
+                    Th2DCom.Ymouse(2) = Ymb
                     KmouseDrag = 1
                 End If
             End If
@@ -1983,6 +1989,8 @@ L010:
     End Sub
 
     Private Sub PictureBox1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseMove
+
+        Dim k As Integer
 
         ' 作図エリアでのマウスの移動処理
         If e.Button = Windows.Forms.MouseButtons.Left Then
@@ -1997,12 +2005,29 @@ L010:
                         End If
 
                         ' The erase above must use the previous corners, so it has to come before
-                        ' Xmouse(2) is updated.
+                        ' the corners are updated. They are ordered afresh from the press point in
+                        ' slot 0 on every move, so a drag up or to the left keeps its start corner.
                         Xmb = e.X
                         Ymb = e.Y
 
+                        Th2DCom.Xmouse(1) = Th2DCom.Xmouse(0)
+                        Th2DCom.Ymouse(1) = Th2DCom.Ymouse(0)
                         Th2DCom.Xmouse(2) = Xmb
                         Th2DCom.Ymouse(2) = Ymb
+                        ' The corners are kept ordered with Xmouse(1), Ymouse(1) at top-left. The
+                        ' Integer temporary is exact because mouse positions are whole pixels.
+                        If Th2DCom.Xmouse(1) > Th2DCom.Xmouse(2) Then
+                            ' 格納値逆順の場合は入れ替え
+                            k = Th2DCom.Xmouse(1)
+                            Th2DCom.Xmouse(1) = Th2DCom.Xmouse(2)
+                            Th2DCom.Xmouse(2) = k
+                        End If
+                        If Th2DCom.Ymouse(1) > Th2DCom.Ymouse(2) Then
+                            ' 格納値逆順の場合は入れ替え
+                            k = Th2DCom.Ymouse(1)
+                            Th2DCom.Ymouse(1) = Th2DCom.Ymouse(2)
+                            Th2DCom.Ymouse(2) = k
+                        End If
 
                         XYfocus.X = Th2DCom.Xmouse(1)
                         XYfocus.Y = Th2DCom.Ymouse(1)
@@ -2031,11 +2056,10 @@ L010:
 
         Th2DCom.DrawFocusRect(Gx)
 
-        ' Xmouse(1), Ymouse(1) keep the press point, so the corners are ordered here.
-        x1 = Math.Min(Th2DCom.Xmouse(1), Th2DCom.Xmouse(2))
-        y1 = Math.Min(Th2DCom.Ymouse(1), Th2DCom.Ymouse(2))
-        x2 = Math.Max(Th2DCom.Xmouse(1), Th2DCom.Xmouse(2))
-        y2 = Math.Max(Th2DCom.Ymouse(1), Th2DCom.Ymouse(2))
+        x1 = Th2DCom.Xmouse(1)
+        y1 = Th2DCom.Ymouse(1)
+        x2 = Th2DCom.Xmouse(2)
+        y2 = Th2DCom.Ymouse(2)
 
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' マウス左クリック
