@@ -51,7 +51,9 @@ Public Class AnalDat6
         Dim ke As Integer = 0
         Try
             Call FEM2DFileInU(Fm, ke)
-            If ke < 0 Then Exit Sub
+            ' A header that does not match clears KfileOK, so the load handler does not list the
+            ' file as a recent one or save it as the last file.
+            If ke < 0 Then KfileOK = 0 : Exit Sub
         Catch
             FileClose(Kx)
             ke = -1
@@ -130,10 +132,12 @@ Public Class AnalDat6
         ReDim NNelem(Nelem, 8), NumMat(Nelem)
         ReDim X(Npoint), Y(Npoint), TempInit(Npoint)
 
-        ' Skips lines up to the exact heading "材料データの成分数", then skips one more line.
+        ' Skips lines up to the exact heading "材料データの成分数", then skips one more line. At the
+        ' end of the file ReadLine gives Nothing, which ends the loop; the element lines below then
+        ' throw and the caller reports the file as unreadable.
         Do
             kt = Read1.ReadLine()
-        Loop Until kt = "材料データの成分数"
+        Loop Until kt = "材料データの成分数" Or kt Is Nothing
         Read1.ReadLine()
 
         For ie = 1 To Nelem
@@ -269,6 +273,9 @@ Public Class AnalDat6
                     Call DfileIn2()
 
             End Select
+            ' A read that failed or was refused clears KfileOK; such a file is neither listed as
+            ' recent nor kept as the last file.
+            If KfileOK = 0 Then Me.Close() : Exit Sub
 
             ' The recent-file list is updated only when the file differs from the current first
             ' entry.

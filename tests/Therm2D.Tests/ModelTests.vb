@@ -114,6 +114,17 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Sub Fem2dFileWithoutMaterialHeadingIsRefused()
+        Dim fem = Data.Copy("fem2d.dat")
+        File.WriteAllText(fem, File.ReadAllText(fem).Replace("材料データの成分数", "材料データの成分数, 3"))
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(PickFile(fem))
+        menu.MenuFile9.PerformClick()
+        Assert.Equal({"ファイルエラー: 入力データファイルを読み込めません！"}, Ui.Seen)
+    End Sub
+
+    <Fact>
     Sub Fem2dImportDropsRadiationGroupsOfModelBefore()
         Open("group.dat")
         Dim menu As New Th2DMenu
