@@ -85,11 +85,15 @@ Public Class Th2DMenu
     End Sub
 
     ''' <summary>
-    ''' AnalDat6 takes no arguments, so Fm and InOut must be set before the form is shown.
+    ''' AnalDat6 takes no arguments, so Fm and InOut must be set before the form is shown. As for
+    ''' データファイル読み込み, unsaved changes are confirmed first, and No leaves everything as it was.
     ''' </summary>
     Private Sub UFileBOpen(i As Integer)
         'データファイルを開く（入出力指定なし）
         '『最近使用したファイル』からのデータを読み込みのみ(InOut=0)で設定
+        Dim iflag As Integer
+        Call DataStoreCheck(iflag)
+        If iflag = 7 Then Exit Sub
         Fm = UFileB(i)
         InOut = 0
         Dim Form02 As New AnalDat6

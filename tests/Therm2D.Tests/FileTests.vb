@@ -60,6 +60,20 @@ Public Class FileTests
         Assert.Equal(model, Fm)
     End Sub
 
+    <Fact>
+    Sub RecentFileAsksBeforeDroppingChanges()
+        File.WriteAllLines(Path.Combine(Application.StartupPath, "Th2DUFileB.tmp"), {Data.Copy("two.dat")})
+        Fm = Data.Copy("square.dat")
+        DfileInputU(Fm)
+        KdataChange = 1
+        Dim menu As New Th2DMenu
+        menu.Show()
+        Ui.Expect(Press("No"))
+        menu.UseFileB1.PerformClick()
+        Assert.Equal({"データ変更の警告: " & Fm & "ファイルが変更されていますが、保存なしでよいですか？"}, Ui.Seen)
+        Assert.Equal(8, Npoint)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         CloseAll()
     End Sub
