@@ -660,8 +660,9 @@ Public Class Th2DDat9
             Rvy = Rvxbase * Rvxbase + Rvxadd * Rvxadd - Rvx * Rvx
             Rcos = CSng(0.5 * Rvy / (Rvxbase * Rvxadd))
             ' Only the size of the sine comes from the cosine. Its sign is set from the area test
-            ' below.
-            Rsin = CSng(Sqrt(1 - Rcos * Rcos))
+            ' below. When the added structure is already in line, rounding can put the cosine just
+            ' past 1, so the square is kept at 0 or more.
+            Rsin = CSng(Sqrt(Max(0, 1 - Rcos * Rcos)))
 
             X1 = Xdata1(KPbase(1)) : Y1 = Ydata1(KPbase(1))
             X2 = Xdata1(KPbase(2)) : Y2 = Ydata1(KPbase(2))

@@ -60,20 +60,38 @@ Public Class ModelTests
     <Fact>
     Sub JoinAddsSquareAtNode()
         Dim square = Data.Copy("square.dat")
+        Join(square, square, "3", "1")
+        Assert.Equal({2, 13, 6}, {Nelem, Npoint, Nbound})
+        Assert.Equal({3, 9, 10, 11, 12, 13, 5, 4}, Enumerable.Range(1, 8).Select(Function(j) NNelem(2, j)))
+        Assert.Equal(2.0F, X(10))
+    End Sub
+
+    <Fact>
+    Sub JoinAtTwoPointsInLineKeepsCoordinates()
+        Dim square = Data.Copy("square.dat")
+        Dim added = Path.Combine(Path.GetDirectoryName(square), "short.dat")
+        File.WriteAllText(added, File.ReadAllText(square).Replace(" 5, 1, 1", " 5, 1, 0.999") _
+            .Replace(" 6, 0.5, 1", " 6, 0.5, 0.999").Replace(" 7, 0, 1", " 7, 0, 0.999"))
+        Join(square, added, "3", "1", "5", "7")
+        Assert.Equal(13, Npoint)
+        Assert.Equal(2.0F, X(10), 4)
+        Assert.Equal(0.999F, Y(12), 4)
+    End Sub
+
+    ''' <summary>Joins the added file to the base one in 構造の合成 at one or two pairs of nodes
+    ''' (base node, added node) and answers No to saving the result.</summary>
+    Private Sub Join(base As String, added As String, ParamArray nodes() As String)
         Dim menu As New Th2DMenu
         menu.Show()
         menu.MenuFile7.PerformClick()
         Dim join = Application.OpenForms.OfType(Of Th2DDat9)().Single()
-        join.TextBox1.Text = square
-        join.TextBox2.Text = square
-        join.RadioButton2.PerformClick()
-        join.TextBox3.Text = "3"
-        join.TextBox4.Text = "1"
+        join.TextBox1.Text = base
+        join.TextBox2.Text = added
+        If nodes.Length = 2 Then join.RadioButton2.PerformClick() Else join.RadioButton3.PerformClick()
+        join.TextBox3.Text = nodes(0) : join.TextBox4.Text = nodes(1)
+        If nodes.Length = 4 Then join.TextBox5.Text = nodes(2) : join.TextBox6.Text = nodes(3)
         Ui.Expect(Press("No"))
         join.Button1.PerformClick()
-        Assert.Equal({2, 13, 6}, {Nelem, Npoint, Nbound})
-        Assert.Equal({3, 9, 10, 11, 12, 13, 5, 4}, Enumerable.Range(1, 8).Select(Function(j) NNelem(2, j)))
-        Assert.Equal(2.0F, X(10))
     End Sub
 
     <Fact>
