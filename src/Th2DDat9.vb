@@ -552,6 +552,7 @@ Public Class Th2DDat9
         '要素解析のタイトルの書き込み
 
         gr.DrawString(Title, rfont, rbrush, 4, 4)
+        rfont.Dispose() : rbrush.Dispose()
 
         For ne = KE1 To KE2
             X1 = 0 : Y1 = 0
@@ -696,8 +697,6 @@ Public Class Th2DDat9
         Dim ioff, n1, n2 As Integer
 
 
-        Dim gr As Graphics = PictureBox1.CreateGraphics()
-
         ' This reloads the base file into the shared arrays, so the node range checked is that of
         ' the base structure.
         If System.IO.File.Exists(Fm) Then
@@ -731,6 +730,8 @@ Public Class Th2DDat9
                 End If
             End If
 
+            ' The graphics are made only here, so the returns above leave none undisposed.
+            Dim gr As Graphics = PictureBox1.CreateGraphics()
             gr.Clear(Color.White)
 
             DrawExecute(n1, n2, gr)
@@ -750,7 +751,6 @@ Public Class Th2DDat9
         Dim ioff, n1, n2 As Integer
 
 
-        Dim gr As Graphics = PictureBox2.CreateGraphics()
         If System.IO.File.Exists(Fadd) Then
             ioff = 0
             Try
@@ -781,6 +781,7 @@ Public Class Th2DDat9
                     Exit Sub
                 End If
             End If
+            Dim gr As Graphics = PictureBox2.CreateGraphics()
             gr.Clear(Color.White)
 
             DrawExecute(n1, n2, gr)
