@@ -61,7 +61,9 @@ Public Class Th2DDat4
         Dim i, k1 As Integer
         Dim rou1 As Single
         rou1 = Rou(k)
-        Rou(k) = CSng(TextBox1.Text)
+        ' Val reads an empty box or text that is not a number as 0, as for the grid cells below;
+        ' データチェック then reports the density.
+        Rou(k) = Val(TextBox1.Text)
         ' Only a change in density sets KdataChange here. Grid values are copied back without
         ' comparison.
         If rou1 <> Rou(k) Then

@@ -108,6 +108,17 @@ Public Class EntryTests
         Assert.Equal(0, Npoint)
     End Sub
 
+    <Fact>
+    Sub EmptyDensityIsStoredAsZeroWithGrid()
+        Entry("0", 5)
+        Dim d4 = Opened(Of Th2DDat4)()
+        Enter(d4.DataGrid1, 0, 2, "5")
+        d4.TextBox1.Text = ""
+        d4.Button1.PerformClick()
+        Assert.Equal({0.0F, 5.0F}, {Rou(1), Rlamda(1, 1)})
+        Opened(Of Th2DDat1)()
+    End Sub
+
     ''' <summary>Shows the menu and reads two.dat through データファイル読み込み.</summary>
     Private Function OpenTwo() As Th2DMenu
         Dim menu As New Th2DMenu
@@ -115,6 +126,20 @@ Public Class EntryTests
         Ui.Expect(PickFile(Data.Copy("two.dat")))
         menu.MenuFile0.PerformClick()
         Return menu
+    End Function
+
+    ''' <summary>Reads two.dat, opens データ入力・修正 with this count of radiation groups and
+    ''' presses 設定 in Th2DDat2 this many times.</summary>
+    Private Function Entry(groups As String, presses As Integer) As Th2DDat2
+        OpenTwo().MenuFile1.PerformClick()
+        Dim d1 = Opened(Of Th2DDat1)()
+        d1.TextBox12.Text = groups
+        d1.Button1.PerformClick()
+        Dim d2 = Opened(Of Th2DDat2)()
+        For i = 1 To presses
+            d2.Button1.PerformClick()
+        Next
+        Return d2
     End Function
 
     ''' <summary>Types values into the cells from (col, row) rightwards and lifts the mouse, as a
