@@ -1451,6 +1451,8 @@ Public Class Th2DDat2
             If scale = 0 Then
                 Exit Sub
             Else
+                ' Grid edits are stored first, so that they are scaled and not lost.
+                Call PDatStore()
                 For jstart = 1 To Npoint
                     X(jstart) = scale * X(jstart)
                     Y(jstart) = scale * Y(jstart)

@@ -109,6 +109,16 @@ Public Class EntryTests
     End Sub
 
     <Fact>
+    Sub BulkMultiplyScalesEditedCoordinate()
+        Dim d2 = Entry("0", 1)
+        Enter(d2.DataGrid1, 2, 1, "7")
+        Ui.Expect(Type("2"))
+        d2.Button3.PerformClick()
+        Assert.Equal({14.0F, 0.0F}, {X(3), Y(3)})
+        Assert.Equal(" 14", CType(d2.DataGrid1.DataSource, DataTable).Rows(2)(1))
+    End Sub
+
+    <Fact>
     Sub EmptyDensityIsStoredAsZeroWithGrid()
         Entry("0", 5)
         Dim d4 = Opened(Of Th2DDat4)()
