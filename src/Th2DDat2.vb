@@ -631,6 +631,13 @@ Public Class Th2DDat2
         If dlta(jx - 1) = "" Then jx = jx - 1
         jk = DataGrid1.CurrentCell.ColumnIndex
         jmove = DataGrid1.CurrentCell.RowIndex
+        ' The Store routines of stages 4–8 drop the rows whose first number is negative, so each
+        ' such row above the current one moves the paste start up by one row.
+        If KStage >= 4 And KStage <= 8 Then
+            For i = 0 To DataGrid1.CurrentCell.RowIndex - 1
+                If CInt(Val(DataGrid1(1, i).Value)) < 0 Then jmove = jmove - 1
+            Next
+        End If
         Inum = jmove : Jnum = jk
         ' The stage is stored plus 1 so that the initial 0 never matches a real stage. CancelTreat
         ' undoes only when the current stage equals this value minus 1.
@@ -639,7 +646,8 @@ Public Class Th2DDat2
             Case 0
                 ' Storing first keeps grid edits that are not yet in the arrays, and the pasted
                 ' cells then overwrite them. The Store routines for stages 4–8 may also drop
-                ' negative rows, which changes the count used for jdmax.
+                ' negative rows, which changes the count used for jdmax, so those stages show the
+                ' grid again before the snapshot below reads it.
                 Call EDatStore()
                 jdmax = Nelem - 1
                 jmax = 9
@@ -653,22 +661,27 @@ Public Class Th2DDat2
                 jmax = 1
             Case 4
                 Call BDatStore()
+                Call BDatDisp()
                 jdmax = Nbound - 1
                 jmax = Nstep + 1
             Case 5
                 Call HDatStore()
+                Call HDatDisp()
                 jdmax = Nflux - 1
                 jmax = Nstep + 3
             Case 6
                 Call ADatStore()
+                Call ADatDisp()
                 jdmax = Namb - 1
                 jmax = 2 * Nstep + 3
             Case 7
                 Call RDatStore()
+                Call RDatDisp()
                 jdmax = Nrad - 1
                 jmax = 2 * Nstep + 3
             Case 8
                 Call QDatStore()
+                Call QDatDisp()
                 jdmax = Nqint - 1
                 jmax = Nstep + 1
             Case 10
@@ -676,13 +689,14 @@ Public Class Th2DDat2
                 jdmax = Npoint - 1
                 jmax = 1
         End Select
-        ' This snapshots the grid cells (columns 1..jmax, rows 0..jdmax) after the Store call and
+        ' This snapshots the table cells (columns 1..jmax, rows 0..jdmax) after the Store call and
         ' before the pasted values are written. Column 0 holds only the row number and is not
-        ' kept. CancelTreat reads the snapshot back using the same column indices.
+        ' kept. CancelTreat reads the snapshot back using the same column indices. The table is
+        ' read rather than the grid, whose rows Mono may not have rebuilt yet after a new table.
         ReDim DataBuf(jmax, jdmax)
         For i = 0 To jdmax
             For j = 1 To jmax
-                DataBuf(j, i) = DataGrid1(j, i).Value
+                DataBuf(j, i) = Dtx.Rows(i).Item(j)
             Next
         Next
         Select Case KStage

@@ -119,6 +119,21 @@ Public Class EntryTests
     End Sub
 
     <Fact>
+    Sub PasteBelowDeletedRowLandsOnChosenRowAndUndoes()
+        Dim d2 = Entry("0", 3)
+        Dim g = d2.DataGrid1
+        Enter(g, 0, 1, "-1")
+        g.CurrentCell = g(2, 2)
+        Clipboard.SetText("55")
+        d2.Button6.PerformClick()
+        Assert.Equal({2, 8, 7}, {Nbound, Nrest(1), Nrest(2)})
+        Assert.Equal({0.0F, 55.0F}, {TempFix(1, 1), TempFix(2, 1)})
+        d2.Button7.PerformClick()
+        Assert.Equal({2, 8, 7}, {Nbound, Nrest(1), Nrest(2)})
+        Assert.Equal({0.0F, 0.0F}, {TempFix(1, 1), TempFix(2, 1)})
+    End Sub
+
+    <Fact>
     Sub EmptyDensityIsStoredAsZeroWithGrid()
         Entry("0", 5)
         Dim d4 = Opened(Of Th2DDat4)()
