@@ -1534,20 +1534,21 @@ Public Class Th2DDat2
                         result = result & cr
                         Try
                             input = InputBox(result, "一括コピー", , , )
-                            If input = "" Then Exit Sub
+                            If input = "" Then Exit Do
                             jstart = CInt(Val(input))
                         Catch
                             Exit Do
                         End Try
 
-                        ' Any negative source number ends the loop. An empty answer at any prompt
-                        ' returns at once, which skips the flag setting and redisplay at the end.
+                        ' Any negative source number ends the loop, and so does an empty answer at
+                        ' any prompt. The grid is then shown again, since the Store call above may
+                        ' have dropped rows.
                         If jstart < 0 Then Exit Do
 
                         result = "次に、コピー先の開始" & sheet & "を入力してください。"
                         Try
                             input = InputBox(result, "一括コピー", , , )
-                            If input = "" Then Exit Sub
+                            If input = "" Then Exit Do
                             jmove = CInt(Val(input))
                         Catch
                             Exit Do
@@ -1556,7 +1557,7 @@ Public Class Th2DDat2
                         result = "最後に、コピー先の終了" & sheet & "を入力してください。"
                         Try
                             input = InputBox(result, "一括コピー", , , )
-                            If input = "" Then Exit Sub
+                            If input = "" Then Exit Do
                             kend = CInt(Val(input))
                         Catch
                             Exit Do
@@ -1622,6 +1623,9 @@ Public Class Th2DDat2
                         End Select
                         jok = 1
                     Loop
+                    ' With no valid destination start (-1 at the first prompt, or a value the
+                    ' check refused), the grid is shown from the top.
+                    If jmove < 1 Or jmove > jmax Then jmove = 1
             End Select
         End If
         KdataChange = 1 : Kchange = 1

@@ -134,6 +134,17 @@ Public Class EntryTests
     End Sub
 
     <Fact>
+    Sub BulkCopyCancelledAfterDeletingRowKeepsOtherRows()
+        Dim d2 = Entry("0", 3)
+        Enter(d2.DataGrid1, 1, 1, "-1")
+        Ui.Expect(Press("Cancel"))
+        d2.Button3.PerformClick()
+        d2.Button1.PerformClick()
+        Assert.Equal(2, Nbound)
+        Assert.Equal({1, 7}, {Nrest(1), Nrest(2)})
+    End Sub
+
+    <Fact>
     Sub EmptyDensityIsStoredAsZeroWithGrid()
         Entry("0", 5)
         Dim d4 = Opened(Of Th2DDat4)()
