@@ -1700,7 +1700,7 @@ Public Class Th2DDat2
                     Catch
                         Exit Do
                     End Try
-                    If itime > ntimeb Then
+                    If itime > ntimeb Or itime < 0 Then
                         result = "指定の計算メッシュ番号がオーバーです！"
                         MsgBox(result, 0 + 0, "入力エラー")
                         nres = 1
@@ -1723,7 +1723,7 @@ Public Class Th2DDat2
                         Exit Do
                     End Try
 
-                    If jcycle > ncyclec Then
+                    If jcycle > ncyclec Or jcycle < 0 Then
                         result = "指定のサイクル番号がオーバーです！"
                         MsgBox(result, 0 + 0, "入力エラー")
                         nres = 1
@@ -1751,7 +1751,7 @@ Public Class Th2DDat2
                     Catch
                         Exit Do
                     End Try
-                    If istep > ntimec Then
+                    If istep > ntimec Or istep < 0 Then
                         result = "指定のステップ番号がオーバーです！"
                         MsgBox(result, 0 + 0, "入力エラー")
                         nres = 1
