@@ -160,20 +160,27 @@ Public Class Th2DDat3
 
         Iic = DataGrid1.CurrentCell.ColumnIndex
         Jic = DataGrid1.CurrentCell.RowIndex
+        ' RadGStore below drops the rows whose first node is negative, so each such row above the
+        ' current one moves the paste start up by one row.
+        For ic = 0 To DataGrid1.CurrentCell.RowIndex - 1
+            If CInt(Val(DataGrid1.Item(1, ic).Value)) < 0 Then Jic = Jic - 1
+        Next ic
         Inum = Jic
         Jnum = Iic
         ' Stores the group plus one so that undo can tell which group the snapshot belongs to.
         KStageP = KStage + 1
 
         ' Grid edits are stored first, so the snapshot and the pasted values start from the
-        ' current data.
+        ' current data. The grid is shown again, as the store may have dropped rows, and the
+        ' snapshot is read from its new table.
         Call RadGStore(KStage)
+        Call RadGDisp(KStage)
         Ic2 = NumRad(KStage) - 1
         jic3 = 4
         ReDim DataBuf(jic3, Ic2)
         For ic = 0 To Ic2
             For jic2 = 1 To jic3
-                DataBuf(jic2, ic) = DataGrid1.Item(jic2, ic).Value
+                DataBuf(jic2, ic) = Dtx.Rows(ic).Item(jic2)
             Next jic2
         Next ic
 
@@ -213,10 +220,11 @@ Public Class Th2DDat3
             Call RadGStore(KStage)
         End If
         KStage = KStage + 1
-        ' After the last group, the cursor and change flag are reset and the next screen opens.
+        ' The cursor is reset for the next group too, which may have fewer edges than the row of
+        ' the last paste. After the last group, the change flag is reset and the next screen opens.
+        Inum = 0
+        Jnum = 0
         If KStage > NradG Then
-            Inum = 0
-            Jnum = 0
             Kchange = 0
             Dim Form2 As New Th2DDat4
             Form2.Show()
@@ -254,6 +262,10 @@ Public Class Th2DDat3
         If EpsG = 0 Then
             Exit Sub
         End If
+        ' Grid edits are stored first, so that they are kept. The store may drop rows, so the
+        ' grid is shown again from the top.
+        Call RadGStore(KStage)
+        Inum = 0
         For ir = 1 To NumRad(KStage)
             EpsRad(KStage, ir) = EpsG
         Next ir

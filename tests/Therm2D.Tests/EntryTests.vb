@@ -67,25 +67,14 @@ Public Class EntryTests
 
     <Fact>
     Sub GroupSidesAndGroupsGrowThroughTh2DDat3()
-        Dim menu = OpenTwo()
-        menu.MenuFile1.PerformClick()
-        Dim d1 = Opened(Of Th2DDat1)()
-        d1.TextBox12.Text = "1"
-        d1.Button1.PerformClick()
-        Dim d2 = Opened(Of Th2DDat2)()
-        For i = 1 To 5
-            d2.Button1.PerformClick()
-        Next
-        Enter(d2.DataGrid1, 0, 1, "3")
-        d2.Button1.PerformClick()
-        Dim d3 = Opened(Of Th2DDat3)()
+        Dim d3 = GroupOfThree()
         Assert.Equal(3, CType(d3.DataGrid1.DataSource, DataTable).Rows.Count)
         Ui.Expect(Type("0.8"))
         d3.Button3.PerformClick()
         Assert.Equal(0.8F, EpsRad(1, 3))
         d3.Button1.PerformClick()
         Opened(Of Th2DDat4)().Button1.PerformClick()
-        d1 = Opened(Of Th2DDat1)()
+        Dim d1 = Opened(Of Th2DDat1)()
         d1.TextBox12.Text = "2"
         d1.Button1.PerformClick()
         Assert.Equal({3, 0}, {NumRad(1), NumRad(2)})
@@ -145,6 +134,21 @@ Public Class EntryTests
     End Sub
 
     <Fact>
+    Sub GroupPasteBelowDeletedRowsLandsOnChosenRowAndUndoes()
+        Dim d3 = GroupOfThree()
+        Dim g = d3.DataGrid1
+        Enter(g, 0, 1, "-1") : Enter(g, 1, 1, "-1") : Enter(g, 2, 1, "10", "11", "12")
+        g.CurrentCell = g(4, 2)
+        Clipboard.SetText("0.5")
+        d3.Button6.PerformClick()
+        Assert.Equal({1, 10, 12}, {NumRad(1), MemRad(1, 1, 1), MemRad(1, 1, 3)})
+        Assert.Equal(0.5F, EpsRad(1, 1))
+        d3.Button7.PerformClick()
+        Assert.Equal({1, 10, 12}, {NumRad(1), MemRad(1, 1, 1), MemRad(1, 1, 3)})
+        Assert.Equal(0.0F, EpsRad(1, 1))
+    End Sub
+
+    <Fact>
     Sub EmptyDensityIsStoredAsZeroWithGrid()
         Entry("0", 5)
         Dim d4 = Opened(Of Th2DDat4)()
@@ -176,6 +180,14 @@ Public Class EntryTests
             d2.Button1.PerformClick()
         Next
         Return d2
+    End Function
+
+    ''' <summary>Gives two.dat one radiation group of three sides and opens it in Th2DDat3.</summary>
+    Private Function GroupOfThree() As Th2DDat3
+        Dim d2 = Entry("1", 5)
+        Enter(d2.DataGrid1, 0, 1, "3")
+        d2.Button1.PerformClick()
+        Return Opened(Of Th2DDat3)()
     End Function
 
     ''' <summary>Types values into the cells from (col, row) rightwards and lifts the mouse, as a
