@@ -552,6 +552,7 @@ Public Class Th2DDat9
         '要素解析のタイトルの書き込み
 
         gr.DrawString(Title, rfont, rbrush, 4, 4)
+        rfont.Dispose() : rbrush.Dispose()
 
         For ne = KE1 To KE2
             X1 = 0 : Y1 = 0
@@ -660,8 +661,9 @@ Public Class Th2DDat9
             Rvy = Rvxbase * Rvxbase + Rvxadd * Rvxadd - Rvx * Rvx
             Rcos = CSng(0.5 * Rvy / (Rvxbase * Rvxadd))
             ' Only the size of the sine comes from the cosine. Its sign is set from the area test
-            ' below.
-            Rsin = CSng(Sqrt(1 - Rcos * Rcos))
+            ' below. When the added structure is already in line, rounding can put the cosine just
+            ' past 1, so the square is kept at 0 or more.
+            Rsin = CSng(Sqrt(Max(0, 1 - Rcos * Rcos)))
 
             X1 = Xdata1(KPbase(1)) : Y1 = Ydata1(KPbase(1))
             X2 = Xdata1(KPbase(2)) : Y2 = Ydata1(KPbase(2))
@@ -694,8 +696,6 @@ Public Class Th2DDat9
 
         Dim ioff, n1, n2 As Integer
 
-
-        Dim gr As Graphics = PictureBox1.CreateGraphics()
 
         ' This reloads the base file into the shared arrays, so the node range checked is that of
         ' the base structure.
@@ -730,6 +730,8 @@ Public Class Th2DDat9
                 End If
             End If
 
+            ' The graphics are made only here, so the returns above leave none undisposed.
+            Dim gr As Graphics = PictureBox1.CreateGraphics()
             gr.Clear(Color.White)
 
             DrawExecute(n1, n2, gr)
@@ -749,7 +751,6 @@ Public Class Th2DDat9
         Dim ioff, n1, n2 As Integer
 
 
-        Dim gr As Graphics = PictureBox2.CreateGraphics()
         If System.IO.File.Exists(Fadd) Then
             ioff = 0
             Try
@@ -780,6 +781,7 @@ Public Class Th2DDat9
                     Exit Sub
                 End If
             End If
+            Dim gr As Graphics = PictureBox2.CreateGraphics()
             gr.Clear(Color.White)
 
             DrawExecute(n1, n2, gr)

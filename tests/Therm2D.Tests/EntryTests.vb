@@ -67,25 +67,14 @@ Public Class EntryTests
 
     <Fact>
     Sub GroupSidesAndGroupsGrowThroughTh2DDat3()
-        Dim menu = OpenTwo()
-        menu.MenuFile1.PerformClick()
-        Dim d1 = Opened(Of Th2DDat1)()
-        d1.TextBox12.Text = "1"
-        d1.Button1.PerformClick()
-        Dim d2 = Opened(Of Th2DDat2)()
-        For i = 1 To 5
-            d2.Button1.PerformClick()
-        Next
-        Enter(d2.DataGrid1, 0, 1, "3")
-        d2.Button1.PerformClick()
-        Dim d3 = Opened(Of Th2DDat3)()
+        Dim d3 = GroupOfThree()
         Assert.Equal(3, CType(d3.DataGrid1.DataSource, DataTable).Rows.Count)
         Ui.Expect(Type("0.8"))
         d3.Button3.PerformClick()
         Assert.Equal(0.8F, EpsRad(1, 3))
         d3.Button1.PerformClick()
         Opened(Of Th2DDat4)().Button1.PerformClick()
-        d1 = Opened(Of Th2DDat1)()
+        Dim d1 = Opened(Of Th2DDat1)()
         d1.TextBox12.Text = "2"
         d1.Button1.PerformClick()
         Assert.Equal({3, 0}, {NumRad(1), NumRad(2)})
@@ -108,6 +97,68 @@ Public Class EntryTests
         Assert.Equal(0, Npoint)
     End Sub
 
+    <Fact>
+    Sub BulkMultiplyScalesEditedCoordinate()
+        Dim d2 = Entry("0", 1)
+        Enter(d2.DataGrid1, 2, 1, "7")
+        Ui.Expect(Type("2"))
+        d2.Button3.PerformClick()
+        Assert.Equal({14.0F, 0.0F}, {X(3), Y(3)})
+        Assert.Equal(" 14", CType(d2.DataGrid1.DataSource, DataTable).Rows(2)(1))
+    End Sub
+
+    <Fact>
+    Sub PasteBelowDeletedRowLandsOnChosenRowAndUndoes()
+        Dim d2 = Entry("0", 3)
+        Dim g = d2.DataGrid1
+        Enter(g, 0, 1, "-1")
+        g.CurrentCell = g(2, 2)
+        Clipboard.SetText("55")
+        d2.Button6.PerformClick()
+        Assert.Equal({2, 8, 7}, {Nbound, Nrest(1), Nrest(2)})
+        Assert.Equal({0.0F, 55.0F}, {TempFix(1, 1), TempFix(2, 1)})
+        d2.Button7.PerformClick()
+        Assert.Equal({2, 8, 7}, {Nbound, Nrest(1), Nrest(2)})
+        Assert.Equal({0.0F, 0.0F}, {TempFix(1, 1), TempFix(2, 1)})
+    End Sub
+
+    <Fact>
+    Sub BulkCopyCancelledAfterDeletingRowKeepsOtherRows()
+        Dim d2 = Entry("0", 3)
+        Enter(d2.DataGrid1, 1, 1, "-1")
+        Ui.Expect(Press("Cancel"))
+        d2.Button3.PerformClick()
+        d2.Button1.PerformClick()
+        Assert.Equal(2, Nbound)
+        Assert.Equal({1, 7}, {Nrest(1), Nrest(2)})
+    End Sub
+
+    <Fact>
+    Sub GroupPasteBelowDeletedRowsLandsOnChosenRowAndUndoes()
+        Dim d3 = GroupOfThree()
+        Dim g = d3.DataGrid1
+        Enter(g, 0, 1, "-1") : Enter(g, 1, 1, "-1") : Enter(g, 2, 1, "10", "11", "12")
+        g.CurrentCell = g(4, 2)
+        Clipboard.SetText("0.5")
+        d3.Button6.PerformClick()
+        Assert.Equal({1, 10, 12}, {NumRad(1), MemRad(1, 1, 1), MemRad(1, 1, 3)})
+        Assert.Equal(0.5F, EpsRad(1, 1))
+        d3.Button7.PerformClick()
+        Assert.Equal({1, 10, 12}, {NumRad(1), MemRad(1, 1, 1), MemRad(1, 1, 3)})
+        Assert.Equal(0.0F, EpsRad(1, 1))
+    End Sub
+
+    <Fact>
+    Sub EmptyDensityIsStoredAsZeroWithGrid()
+        Entry("0", 5)
+        Dim d4 = Opened(Of Th2DDat4)()
+        Enter(d4.DataGrid1, 0, 2, "5")
+        d4.TextBox1.Text = ""
+        d4.Button1.PerformClick()
+        Assert.Equal({0.0F, 5.0F}, {Rou(1), Rlamda(1, 1)})
+        Opened(Of Th2DDat1)()
+    End Sub
+
     ''' <summary>Shows the menu and reads two.dat through データファイル読み込み.</summary>
     Private Function OpenTwo() As Th2DMenu
         Dim menu As New Th2DMenu
@@ -115,6 +166,28 @@ Public Class EntryTests
         Ui.Expect(PickFile(Data.Copy("two.dat")))
         menu.MenuFile0.PerformClick()
         Return menu
+    End Function
+
+    ''' <summary>Reads two.dat, opens データ入力・修正 with this count of radiation groups and
+    ''' presses 設定 in Th2DDat2 this many times.</summary>
+    Private Function Entry(groups As String, presses As Integer) As Th2DDat2
+        OpenTwo().MenuFile1.PerformClick()
+        Dim d1 = Opened(Of Th2DDat1)()
+        d1.TextBox12.Text = groups
+        d1.Button1.PerformClick()
+        Dim d2 = Opened(Of Th2DDat2)()
+        For i = 1 To presses
+            d2.Button1.PerformClick()
+        Next
+        Return d2
+    End Function
+
+    ''' <summary>Gives two.dat one radiation group of three sides and opens it in Th2DDat3.</summary>
+    Private Function GroupOfThree() As Th2DDat3
+        Dim d2 = Entry("1", 5)
+        Enter(d2.DataGrid1, 0, 1, "3")
+        d2.Button1.PerformClick()
+        Return Opened(Of Th2DDat3)()
     End Function
 
     ''' <summary>Types values into the cells from (col, row) rightwards and lifts the mouse, as a
