@@ -65,19 +65,37 @@ Public Class PostTests
         Opened(Of Th2DPos1)().Button1.PerformClick()
         Dim form = Opened(Of T)()
         Ui.Expect(Press("Yes"))
-        For Each s In {("PictureBox1_MouseDown", 1.03F, -0.03F), ("PictureBox1_MouseMove", 0.5F, 0.5F),
-                       ("PictureBox1_MouseMove", -0.03F, 1.03F), ("PictureBox1_MouseUp", -0.03F, 1.03F)}
-            Dim x = s.Item2, y = s.Item3
+        Mouse(form, ("MouseDown", 1.03F, -0.03F), ("MouseMove", 0.5F, 0.5F), ("MouseMove", -0.03F, 1.03F),
+              ("MouseUp", -0.03F, 1.03F))
+        Assert.Equal({"画像の拡大: 選択領域を拡大しますか？"}, Ui.Seen)
+    End Sub
+
+    ''' <summary>Raises the form's left-button picture handlers named in steps at model points.</summary>
+    Private Sub Mouse(form As Form, ParamArray steps() As (handler As String, x As Single, y As Single))
+        For Each s In steps
+            Dim x = s.x, y = s.y
             XYCalc2(Kaxis, x, y)
             Dim args = New MouseEventArgs(MouseButtons.Left, 1, CInt(x), CInt(y), 0)
-            form.GetType().GetMethod(s.Item1, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, args})
+            form.GetType().GetMethod("PictureBox1_" & s.handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {form, args})
         Next
-        Assert.Equal({"画像の拡大: 選択領域を拡大しますか？"}, Ui.Seen)
     End Sub
 
     <Fact>
     Sub ContourZoomsFrameDraggedUpAndLeft()
         DragUpAndLeftOverSquare(Of Th2DPos2)(Sub(m) m.MenuContour.PerformClick(), "square.rep")
+    End Sub
+
+    ''' <summary>A frame dragged round the square and not taken leaves its corner in pixels; a click
+    ''' up and left of the square would, with that corner, hold the square.</summary>
+    <Fact>
+    Sub ContourClickAfterDragZoomsNothing()
+        Post(Sub(m) m.MenuContour.PerformClick(), "square.rep")
+        Opened(Of Th2DPos1)().Button1.PerformClick()
+        Dim form = Opened(Of Th2DPos2)()
+        Ui.Expect(Press("No"), Press("Yes"))
+        Mouse(form, ("MouseDown", 1.03F, -0.03F), ("MouseMove", -0.03F, 1.03F), ("MouseUp", -0.03F, 1.03F),
+              ("MouseDown", -0.02F, 1.02F), ("MouseUp", -0.02F, 1.02F))
+        Assert.Equal("操作エラー: 拡大する要素がありません！", Ui.Seen.Last())
     End Sub
 
     <Fact>
