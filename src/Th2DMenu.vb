@@ -9,7 +9,7 @@ Public Class Th2DMenu
     ''' </summary>
     Private Sub MatTempSet()
         Dim sTitle, sMsg As String
-        Dim iMatB, iElem, iMat, iNode As Integer
+        Dim iMatB, iElem, NodeNo, iNode As Integer
         Dim TBtemp As Single
         Dim SDummy As String
         '（メニュー）材料番号による初期温度の一括設定
@@ -45,11 +45,10 @@ Public Class Th2DMenu
         End Try
         For iElem = 1 To Nelem
             If NumMat(iElem) = iMatB Then
-                ' Each element has 8 nodes. iMat here holds the node number read from NNelem, not
-                ' a material number.
+                ' Each element has 8 nodes.
                 For iNode = 1 To 8
-                    iMat = NNelem(iElem, iNode)
-                    TempInit(iMat) = TBtemp
+                    NodeNo = NNelem(iElem, iNode)
+                    TempInit(NodeNo) = TBtemp
                 Next iNode
             End If
         Next iElem
