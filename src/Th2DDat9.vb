@@ -978,8 +978,7 @@ Public Class Th2DDat9
         KdataChange = 1
 
         ioff = MsgBox("合成構造を解析用データファイルへ出力しますか？", MsgBoxStyle.YesNo, "計算終了確認")
-        ' 6 is the value MsgBox returns for Yes.
-        If ioff = 6 Then    ' Yes
+        If ioff = vbYes Then
             InOut = 1
             Dim dlg3 = New AnalDat6
             dlg3.Show()

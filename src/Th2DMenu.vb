@@ -92,7 +92,7 @@ Public Class Th2DMenu
         '『最近使用したファイル』からのデータを読み込みのみ(InOut=0)で設定
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then Exit Sub
+        If iflag = vbNo Then Exit Sub
         Fm = UFileB(i)
         InOut = 0
         Dim Form02 As New AnalDat6
@@ -157,8 +157,8 @@ Public Class Th2DMenu
         '直前の入出力ファイルを確認後、データファイルを開く
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        ' An iflag of 7 (the value of vbNo) stops the action before any shared value is changed.
-        If iflag = 7 Then
+        ' An iflag of vbNo stops the action before any shared value is changed.
+        If iflag = vbNo Then
             Exit Sub
         End If
         InOut = 0
@@ -215,7 +215,7 @@ Public Class Th2DMenu
         '（メニュー）FEM2Dファイルの読み込みとTherm2Dへの変換
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then
+        If iflag = vbNo Then
             Exit Sub
         End If
         InOut = 2   '変換のためのConvert2Dが呼び出される（アウトプット有）
@@ -260,7 +260,7 @@ Public Class Th2DMenu
         '直前の入出力ファイルを確認後、定常解析作業窓へ
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then
+        If iflag = vbNo Then
             Exit Sub
         End If
         ' Radiation is handled only by the transient analysis, so the steady run is refused.
@@ -281,7 +281,7 @@ Public Class Th2DMenu
         '直前の入出力ファイルを確認後、非定常解析作業窓へ
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then
+        If iflag = vbNo Then
             Exit Sub
         End If
         Mstat = 1
@@ -299,7 +299,7 @@ Public Class Th2DMenu
         '直前の入出力ファイルを確認後、定常解析作業窓（バッチ処理）へ
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then
+        If iflag = vbNo Then
             Exit Sub
         End If
         ' Refused with radiation, as the interactive steady run in MenuCal0.
@@ -318,7 +318,7 @@ Public Class Th2DMenu
         '直前の入出力ファイルを確認後、非定常解析作業窓へ（バッチ処理）
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then
+        If iflag = vbNo Then
             Exit Sub
         End If
         Mstat = 1
@@ -336,7 +336,7 @@ Public Class Th2DMenu
         KindPost = 1
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then Exit Sub
+        If iflag = vbNo Then Exit Sub
         Dim Form03 As New Th2DPost
         Form03.Show()
     End Sub
@@ -346,7 +346,7 @@ Public Class Th2DMenu
         '温度分布のスライドショー
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then Exit Sub
+        If iflag = vbNo Then Exit Sub
         KindPost = 2
         Dim Form04 As New Th2DPost
         Form04.Show()
@@ -356,7 +356,7 @@ Public Class Th2DMenu
         '解析結果の主要値表示
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then Exit Sub
+        If iflag = vbNo Then Exit Sub
         KindPost = 3
         Dim Form13 As New Th2DPost
         Form13.Show()
@@ -366,7 +366,7 @@ Public Class Th2DMenu
         '（非定常）グラフ化データの作成
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then Exit Sub
+        If iflag = vbNo Then Exit Sub
         KindPost = 4
         Dim Form25 As New Th2DPost
         Form25.Show()
@@ -437,7 +437,7 @@ Public Class Th2DMenu
         '全体体積の計算
         Dim iflag As Integer
         Call DataStoreCheck(iflag)
-        If iflag = 7 Then
+        If iflag = vbNo Then
             Exit Sub
         Else
             Dim Form06 As New Th2DVol
