@@ -51,7 +51,7 @@ Public Class AnalDat8
         '
         ReDim x1(3, 3), x2(3, 3), TransMat(3, 3)
         ' c1 first holds the degrees-to-radians factor, and later the cosine.
-        c1 = 3.141593 / 180.0!
+        c1 = Pai / 180.0!
         zrd1 = zr * c1
         For i = 1 To 3
             x1(i, i) = 1
