@@ -139,10 +139,10 @@ Public Class Th2DDat3
         Dim StrDt As Char() = {Chr(Keys.Tab), ","}
         Dim str1 As String
         Dim Rowmax As Integer
-        Dim Ic2 As Integer
+        Dim RowLast As Integer
         Dim il, ic As Integer
-        Dim Jic, Iic As Integer
-        Dim jic2, jic3, jic4 As Integer
+        Dim RowStart, ColStart As Integer
+        Dim jc, ColLast, Iedge, Col As Integer
 
         If Clipboard.GetDataObject().GetDataPresent(DataFormats.Text) = False Then
             MsgBox("クリップボードのデータ形式が違います！", , "データエラー")
@@ -158,15 +158,15 @@ Public Class Th2DDat3
             Rowmax = Rowmax - 1
         End If
 
-        Iic = DataGrid1.CurrentCell.ColumnIndex
-        Jic = DataGrid1.CurrentCell.RowIndex
+        ColStart = DataGrid1.CurrentCell.ColumnIndex
+        RowStart = DataGrid1.CurrentCell.RowIndex
         ' RadGStore below drops the rows whose first node is negative, so each such row above the
         ' current one moves the paste start up by one row.
         For ic = 0 To DataGrid1.CurrentCell.RowIndex - 1
-            If CInt(Val(DataGrid1.Item(1, ic).Value)) < 0 Then Jic = Jic - 1
+            If CInt(Val(DataGrid1.Item(1, ic).Value)) < 0 Then RowStart = RowStart - 1
         Next ic
-        Inum = Jic
-        Jnum = Iic
+        Inum = RowStart
+        Jnum = ColStart
         ' Stores the group plus one so that undo can tell which group the snapshot belongs to.
         KStageP = KStage + 1
 
@@ -175,39 +175,38 @@ Public Class Th2DDat3
         ' snapshot is read from its new table.
         Call RadGStore(KStage)
         Call RadGDisp(KStage)
-        Ic2 = NumRad(KStage) - 1
-        jic3 = 4
-        ReDim DataBuf(jic3, Ic2)
-        For ic = 0 To Ic2
-            For jic2 = 1 To jic3
-                DataBuf(jic2, ic) = Dtx.Rows(ic).Item(jic2)
-            Next jic2
+        RowLast = NumRad(KStage) - 1
+        ColLast = 4
+        ReDim DataBuf(ColLast, RowLast)
+        For ic = 0 To RowLast
+            For jc = 1 To ColLast
+                DataBuf(jc, ic) = Dtx.Rows(ic).Item(jc)
+            Next jc
         Next ic
 
 
         For il = 0 To Rowmax - 1
-            ic = Jic + il
+            ic = RowStart + il
             ' A paste never adds rows; lines past the last edge are dropped.
-            If ic > Ic2 Then
+            If ic > RowLast Then
                 Exit For
             End If
-            ' jic3 now holds the 1-based edge number used by MemRad and EpsRad.
-            jic3 = ic + 1
+            Iedge = ic + 1
 
             ' Cells are split on tab or comma. Column 0 (edge No.) and anything past the
             ' emissivity column are skipped.
             StrColumns = StrRows(il).Split(StrDt)
-            For jic2 = 0 To StrColumns.Length - 1
-                jic4 = Iic + jic2
-                If jic4 > 4 Or jic4 <= 0 Then
+            For jc = 0 To StrColumns.Length - 1
+                Col = ColStart + jc
+                If Col > 4 Or Col <= 0 Then
                     Continue For
                 End If
-                If jic4 <= 3 Then
-                    MemRad(KStage, jic3, jic4) = Val(StrColumns(jic2))
+                If Col <= 3 Then
+                    MemRad(KStage, Iedge, Col) = Val(StrColumns(jc))
                 Else
-                    EpsRad(KStage, jic3) = Val(StrColumns(jic2))
+                    EpsRad(KStage, Iedge) = Val(StrColumns(jc))
                 End If
-            Next jic2
+            Next jc
         Next il
         Call RadGDisp(KStage)
         DataGrid1.CurrentCell = DataGrid1(Jnum, Inum)
@@ -242,7 +241,7 @@ Public Class Th2DDat3
 
     Private Sub Button3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim EpsG As Single
-        Dim midas1 As String
+        Dim Reply As String
         Dim prompt As String
         Dim title As String
         Dim ir As Integer
@@ -250,11 +249,11 @@ Public Class Th2DDat3
         prompt = "一括設定の放射率を入力してください。"
         title = "放射率の入力"
         Try
-            midas1 = InputBox(prompt, title)
-            If midas1 = "" Then
+            Reply = InputBox(prompt, title)
+            If Reply = "" Then
                 Exit Sub
             End If
-            EpsG = Val(midas1)
+            EpsG = Val(Reply)
         Catch
             Exit Sub
         End Try
