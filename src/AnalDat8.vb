@@ -46,13 +46,12 @@ Public Class AnalDat8
         '
         Dim x1(,), x2(,) As Single
         Dim i, j, k As Integer
-        Dim c1, s1 As Single
+        Dim c1, s1, drad As Single
         Dim zrd1 As Single
         '
         ReDim x1(3, 3), x2(3, 3), TransMat(3, 3)
-        ' c1 first holds the degrees-to-radians factor, and later the cosine.
-        c1 = Pai / 180.0!
-        zrd1 = zr * c1
+        drad = Pai / 180.0!
+        zrd1 = zr * drad
         For i = 1 To 3
             x1(i, i) = 1
         Next i

@@ -628,7 +628,7 @@ Public Class Th2DDat9
         'XdataとYdataは既に定義されているとする
         Dim n1 As Integer
 
-        Dim Rvx, Rvy, Rvxbase, Rvxadd, Rsin, Rcos As Single
+        Dim Rvx, Rvy, Rvxbase, Rvxadd, Rsin, Rcos, Area2 As Single
         Dim X1, Y1, X2, Y2 As Single
 
 
@@ -668,12 +668,11 @@ Public Class Th2DDat9
             X1 = Xdata1(KPbase(1)) : Y1 = Ydata1(KPbase(1))
             X2 = Xdata1(KPbase(2)) : Y2 = Ydata1(KPbase(2))
             Rvx = Xdata2(KPadd(2)) : Rvy = Ydata2(KPadd(2))
-            ' Rvxbase is reused here: its length is no longer needed and it now receives twice the
-            ' signed area of triangle base1, base2, moved add2. A positive value means add2 lies
-            ' counter-clockwise of the line base1 to base2, so the turn must be clockwise and the
-            ' sine is negated.
-            AreaCalc(Rvxbase, X1, Y1, X2, Y2, Rvx, Rvy)
-            If Rvxbase > 0 Then
+            ' Area2 receives twice the signed area of triangle base1, base2, moved add2. A positive
+            ' value means add2 lies counter-clockwise of the line base1 to base2, so the turn must
+            ' be clockwise and the sine is negated.
+            AreaCalc(Area2, X1, Y1, X2, Y2, Rvx, Rvy)
+            If Area2 > 0 Then
                 Rsin = -Rsin
             End If
 
