@@ -547,7 +547,6 @@ Public Class Th2DDat9
 
         rfont = New Font("ＭＳ ゴシック", 8)
         rbrush = New SolidBrush(Color.Black)
-        D0 = Xupper : D0 = Xlower : D0 = Yupper : D0 = Ylower
 
         '要素解析のタイトルの書き込み
 
