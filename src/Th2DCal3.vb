@@ -77,7 +77,7 @@ Public Class Th2DCal3
                 Call JacobElem(ie, jj, djac)
                 WG = djac * WeightG(kg) * WeightG(jg)
                 ' For Ntype 4 each Gauss weight is multiplied by 2π times the radius XG.
-                If Ntype = 4 Then WG = WG * 6.283185005187988 * XG(jj)
+                If Ntype = 4 Then WG = WG * Dpai * XG(jj)
                 den = TG(jj)
                 '材料物性値の温度依存性
                 Call StateCalc(nm, kdiv, den)
@@ -318,7 +318,7 @@ Public Class Th2DCal3
                     Call ShapeFunc(gpos2, gpos1)
                     Call JacobElem(n, jk, djac)
                     WG = djac * WeightG(kg) * WeightG(jg)
-                    If Ntype = 4 Then WG = WG * 6.283185005187988 * XG(jk)
+                    If Ntype = 4 Then WG = WG * Dpai * XG(jk)
                     For j = 1 To 8
                         Qq(j) = Qq(j) + qval * Shape(j) * WG
                     Next j
@@ -391,7 +391,7 @@ Public Class Th2DCal3
                             End If
 
                             ' rdis is the squared distance returned by VectorCalG.
-                            sigr = (e(1) * e(2)) / (3.1415929794311523 * rdis) * alen2
+                            sigr = (e(1) * e(2)) / (Pai * rdis) * alen2
                             tgi = alen * sigr
 
                             ' Uses the same factor σ(T1 + T2)(T1² + T2²) as Radiation, divided by
@@ -758,7 +758,7 @@ Public Class Th2DCal3
             dys = dys + Ds(i) * YE(i)
         Next
         dj = Math.Sqrt(dxs ^ 2 + dys ^ 2) * WeightG(ig)
-        If Ntype = 4 Then dj = dj * 6.283185005187988 * XG(ig)
+        If Ntype = 4 Then dj = dj * Dpai * XG(ig)
     End Sub
     Private Sub SideJacob2(ByVal ig As Integer, ByRef dj As Double)
         '//////////////////////////////////////////////////////////////////
@@ -782,7 +782,7 @@ Public Class Th2DCal3
             dys = dys + Ds(i) * YE2(i)
         Next
         dj = Math.Sqrt(dxs ^ 2 + dys ^ 2) * WeightG(ig)
-        If Ntype = 4 Then dj = dj * 6.283185005187988 * XG2(ig)
+        If Ntype = 4 Then dj = dj * Dpai * XG2(ig)
     End Sub
 
     ''' <summary>
@@ -809,7 +809,7 @@ Public Class Th2DCal3
             b2 = b2 + Ds(i) * YE(i)
         Next
         dj = Math.Sqrt(b1 ^ 2 + b2 ^ 2) * WeightG(ig)
-        If Ntype = 4 Then dj = dj * 6.283185005187988 * XG(ig)
+        If Ntype = 4 Then dj = dj * Dpai * XG(ig)
     End Sub
     ''' <summary>
     ''' Counterpart for the second surface; writes Shape2, XG2 and YG2, but shares Ds.
@@ -834,7 +834,7 @@ Public Class Th2DCal3
             b2 = b2 + Ds(i) * YE2(i)
         Next
         dj = Math.Sqrt(b1 ^ 2 + b2 ^ 2) * WeightG(ig)
-        If Ntype = 4 Then dj = dj * 6.283185005187988 * XG2(ig)
+        If Ntype = 4 Then dj = dj * Dpai * XG2(ig)
     End Sub
     ''' <summary>
     ''' Gaussian elimination on the symmetric band, without pivoting, so every pivot Tk(i,1) must be

@@ -98,9 +98,9 @@ Public Class Th2DCal4
                 ShapeFunc(vs, ts)
                 JacobElem(ie, ki, dj)
                 ESum = dj * Th2DCom.WeightG(ig) * Th2DCom.WeightG(jg)
-                ' Ntype 4 weights by 2π times the x coordinate of the Gauss point (6.283185 = 2π).
+                ' Ntype 4 weights by 2π times the x coordinate of the Gauss point.
                 If Th2DCom.Ntype = 4 Then
-                    ESum = ESum * 6.283185! * XG(ki)
+                    ESum = ESum * Dpai * XG(ki)
                 End If
                 ' TG(ki) is the temperature at this Gauss point. It is valid only after JacobElem
                 ' has run for the current ShapeFunc values, and it selects the material division.
@@ -423,7 +423,7 @@ Public Class Th2DCal4
                     JacobElem(ki, kjg, dj)
                     cs = dj * Th2DCom.WeightG(ig) * Th2DCom.WeightG(jg)
                     If Th2DCom.Ntype = 4 Then
-                        cs = cs * 6.283185! * XG(kjg)
+                        cs = cs * Dpai * XG(kjg)
                     End If
                     For i = 1 To 8
                         Qq(i) = Qq(i) + qow * Shape(i) * cs
@@ -514,7 +514,7 @@ Public Class Th2DCal4
                             ' radiation coefficient, so these two lines must stay in this order.
                             ' ts7 is cos1·cos2/(π r²)·ds2, and ts5 = ds·ts7 is this pair's
                             ' area-weighted view factor.
-                            ts7 = Ria(1) * Ria(2) / (3.141593! * sigma) * ds2
+                            ts7 = Ria(1) * Ria(2) / (Pai * sigma) * ds2
                             ts5 = ds * ts7
                             ' Linearises the fourth-power exchange: σ(T1⁴−T2⁴) =
                             ' σ(T1+T2)(T1²+T2²)(T1−T2). The bracketed factor goes into the matrix
@@ -894,7 +894,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(wx ^ 2 + wy ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG(ig)
+            dj = dj * Dpai * XG(ig)
         End If
     End Sub
     ''' <summary>
@@ -931,7 +931,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(wx ^ 2 + wy ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG2(ig)
+            dj = dj * Dpai * XG2(ig)
         End If
     End Sub
     ''' <summary>
@@ -961,7 +961,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(b1 ^ 2 + b2 ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG(ig)
+            dj = dj * Dpai * XG(ig)
         End If
     End Sub
     Private Sub SideJacobS2(ByVal ig As Integer, ByVal s As Double, ByRef b1 As Double, ByRef b2 As Double, ByRef dj As Double)
@@ -988,7 +988,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(b1 ^ 2 + b2 ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG2(ig)
+            dj = dj * Dpai * XG2(ig)
         End If
     End Sub
     Private Sub Solver1(ByVal mb As Integer)
