@@ -333,7 +333,7 @@ Public Class Th2DCal4
             tempc = "計算実行エラー"
             MsgBox("要素" & LTrim(Str(ie)) & "（ガウス点" & LTrim(Str(kg)) & _
             "）でヤコビアン面積が負か０になりました。", _
-            0, tempc)
+            MsgBoxStyle.OkOnly, tempc)
             End
         End If
         Dim dj1 As Single
@@ -1542,10 +1542,10 @@ Public Class Th2DCal4
         Label3.Text = tempc
         tempc = "計算が終了しました。"
         Me.BringToFront() ''ｱｸﾃｨﾌにする
-        tempc = tempc & Chr(13) & Chr(10) & Th2DCom.CalcRes
+        tempc = tempc & vbCrLf & Th2DCom.CalcRes
         ' In batch mode the result is only flagged through Kfinish and no message box is shown.
         If Th2DCom.KindBatch = 0 Then
-            MsgBox(tempc, 0, "計算確認")
+            MsgBox(tempc, MsgBoxStyle.OkOnly, "計算確認")
         Else
             Th2DCom.Kfinish = 1
         End If
