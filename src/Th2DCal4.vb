@@ -819,43 +819,43 @@ Public Class Th2DCal4
     Private Sub ShapeFunc(ByVal s As Double, ByVal t As Double)
         Dim s2 As Double
         Dim t2 As Double
-        Dim s1 As Double
-        Dim t1 As Double
         Dim ss As Double
         Dim tt As Double
+        Dim sst As Double
+        Dim sts As Double
         Dim st As Double
-        Dim vd As Double
-        s1 = s * s
+        Dim stst As Double
+        ss = s * s
         s2 = s * 2.0#
-        t1 = t * t
+        tt = t * t
         t2 = t * 2.0#
-        ss = s1 * t
-        tt = s * t1
+        sst = ss * t
+        sts = s * tt
         st = s * t
-        vd = st * 2.0#
-        Shape(1) = (-1.0# + st + s1 + t1 - ss - tt) / 4.0#
-        Shape(2) = (1.0# - t - s1 + ss) / 2.0#
-        Shape(3) = (-1.0# - st + s1 + t1 - ss + tt) / 4.0#
-        Shape(4) = (1.0# + s - t1 - tt) / 2.0#
-        Shape(5) = (-1.0# + st + s1 + t1 + ss + tt) / 4.0#
-        Shape(6) = (1.0# + t - s1 - ss) / 2.0#
-        Shape(7) = (-1.0# - st + s1 + t1 + ss - tt) / 4.0#
-        Shape(8) = (1.0# - s - t1 + tt) / 2.0#
-        Ds(1) = (t + s2 - vd - t1) / 4.0#
+        stst = st * 2.0#
+        Shape(1) = (-1.0# + st + ss + tt - sst - sts) / 4.0#
+        Shape(2) = (1.0# - t - ss + sst) / 2.0#
+        Shape(3) = (-1.0# - st + ss + tt - sst + sts) / 4.0#
+        Shape(4) = (1.0# + s - tt - sts) / 2.0#
+        Shape(5) = (-1.0# + st + ss + tt + sst + sts) / 4.0#
+        Shape(6) = (1.0# + t - ss - sst) / 2.0#
+        Shape(7) = (-1.0# - st + ss + tt + sst - sts) / 4.0#
+        Shape(8) = (1.0# - s - tt + sts) / 2.0#
+        Ds(1) = (t + s2 - stst - tt) / 4.0#
         Ds(2) = -s + st
-        Ds(3) = (-t + s2 - vd + t1) / 4.0#
-        Ds(4) = (1.0# - t1) / 2.0#
-        Ds(5) = (t + s2 + vd + t1) / 4.0#
+        Ds(3) = (-t + s2 - stst + tt) / 4.0#
+        Ds(4) = (1.0# - tt) / 2.0#
+        Ds(5) = (t + s2 + stst + tt) / 4.0#
         Ds(6) = -s - st
-        Ds(7) = (-t + s2 + vd - t1) / 4.0#
-        Ds(8) = (-1.0# + t1) / 2.0#
-        Dt(1) = (s + t2 - s1 - vd) / 4.0#
-        Dt(2) = (-1.0# + s1) / 2.0#
-        Dt(3) = (-s + t2 - s1 + vd) / 4.0#
+        Ds(7) = (-t + s2 + stst - tt) / 4.0#
+        Ds(8) = (-1.0# + tt) / 2.0#
+        Dt(1) = (s + t2 - ss - stst) / 4.0#
+        Dt(2) = (-1.0# + ss) / 2.0#
+        Dt(3) = (-s + t2 - ss + stst) / 4.0#
         Dt(4) = -t - st
-        Dt(5) = (s + t2 + s1 + vd) / 4.0#
-        Dt(6) = (1.0# - s1) / 2.0#
-        Dt(7) = (-s + t2 + s1 - vd) / 4.0#
+        Dt(5) = (s + t2 + ss + stst) / 4.0#
+        Dt(6) = (1.0# - ss) / 2.0#
+        Dt(7) = (-s + t2 + ss - stst) / 4.0#
         Dt(8) = -t + st
     End Sub
 
@@ -940,12 +940,12 @@ Public Class Th2DCal4
     Private Sub SideJacobS(ByVal ig As Integer, ByVal s As Double, ByRef b1 As Double, ByRef b2 As Double, ByRef dj As Double)
         Dim i As Integer
         Dim s2 As Double
-        Dim s1 As Double
+        Dim ss As Double
         s2 = s * 2.0#
-        s1 = s * s
-        Shape(1) = (-s + s1) / 2.0#
-        Shape(2) = 1.0# - s1
-        Shape(3) = (s + s1) / 2.0#
+        ss = s * s
+        Shape(1) = (-s + ss) / 2.0#
+        Shape(2) = 1.0# - ss
+        Shape(3) = (s + ss) / 2.0#
         Ds(1) = (-1.0# + s2) / 2.0#
         Ds(2) = -s2
         Ds(3) = (1.0# + s2) / 2.0#
@@ -967,12 +967,12 @@ Public Class Th2DCal4
     Private Sub SideJacobS2(ByVal ig As Integer, ByVal s As Double, ByRef b1 As Double, ByRef b2 As Double, ByRef dj As Double)
         Dim i As Integer
         Dim s2 As Double
-        Dim s1 As Double
+        Dim ss As Double
         s2 = s * 2.0#
-        s1 = s * s
-        Shape2(1) = (-s + s1) / 2.0#
-        Shape2(2) = 1.0# - s1
-        Shape2(3) = (s + s1) / 2.0#
+        ss = s * s
+        Shape2(1) = (-s + ss) / 2.0#
+        Shape2(2) = 1.0# - ss
+        Shape2(3) = (s + ss) / 2.0#
         Ds(1) = (-1.0# + s2) / 2.0#
         Ds(2) = -s2
         Ds(3) = (1.0# + s2) / 2.0#
