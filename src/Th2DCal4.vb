@@ -1214,7 +1214,7 @@ Public Class Th2DCal4
     ''' </summary>
     Private Sub Th2DCal4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim tempc As String
-        Dim Timer1 As String
+        Dim timebuf As String
         Dim kef As Integer
         Dim i As Integer
         Dim nstart As Integer
@@ -1227,7 +1227,7 @@ Public Class Th2DCal4
         Dim icycle As Integer
         Dim nextcy As Integer
         Dim iterhalf As Integer
-        Dim iteration As Integer
+        Dim iend As Integer
         Dim ectime As Single
         Dim mb As Integer
         Dim rpn1 As Single
@@ -1247,18 +1247,18 @@ Public Class Th2DCal4
         Dim ctime2 As DateTime
         Dim tempopt As Double
         Dim dtempx As Double
-        Dim dtemp1 As Double
-        Dim dtemp2 As Double
+        Dim simtime As Double
+        Dim simtime1 As Double
         Dim dtime1 As Double
-        Dim dtime2 As Double
-        Dim dtempt As Double
+        Dim simtime2 As Double
+        Dim trest As Double
 
         gr = PictureBox2.CreateGraphics
         fo = New Font("ＭＳ ゴシック", 9)
         br = New SolidBrush(Color.Black)
-        Timer1 = ""
+        timebuf = ""
         Me.Show()
-        Call Th2DCom.TimCal(0, Timer1)
+        Call Th2DCom.TimCal(0, timebuf)
         Label1.Text = "計算実施中！"
         Label2.Text = "しばらくお待ちください。"
         Label3.Text = ""
@@ -1268,8 +1268,8 @@ Public Class Th2DCal4
         Fw2 = 100.0#
         ResFile1U()
         tempc = "初期設定処理  "
-        Th2DCom.TimCal(1, Timer1)
-        tempc = tempc & Timer1
+        Th2DCom.TimCal(1, timebuf)
+        tempc = tempc & timebuf
         gr.Clear(Color.White)
         gr.DrawString(tempc, fo, br, 1, 1)
         Dim xinew(Th2DCom.Npoint) As Single
@@ -1291,8 +1291,8 @@ Public Class Th2DCal4
             ''定常解析の場合'条件は、sub inputdata 参照ステップ数は１固定
             LoadSet(1)
             tempc = "要素計算中   "
-            Th2DCom.TimCal(1, Timer1)
-            tempc = tempc & Timer1
+            Th2DCom.TimCal(1, timebuf)
+            tempc = tempc & timebuf
             gr.Clear(Color.White)
             gr.DrawString(tempc, fo, br, 1, 1)
             Application.DoEvents()
@@ -1344,9 +1344,9 @@ Public Class Th2DCal4
             jstep = 0
             ResFile3(kpm, icycle, jstep)
             ctime1 = Now
-            dtemp2 = 0.0#
+            simtime1 = 0.0#
             ctime2 = ctime1
-            dtime2 = 0.0#
+            simtime2 = 0.0#
             kpm = 1
             icycle = 1
             Th2DCom.Dtime = Th2DCom.DtimeInit
@@ -1356,14 +1356,14 @@ Public Class Th2DCal4
             Else
                 tempopt = Th2DCom.TimeStep(1)
                 nextcy = Th2DCom.Idcycle
-                dtemp1 = 0.0#
+                simtime = 0.0#
                 ctime = ctime1
             End If
             Th2DCom.TimeNew = Th2DCom.Dtime
             timen = tempopt
             iterhalf = 0
             jstep = 1
-            iteration = 0
+            iend = 0
             Do
                 ' Each time step starts from a zeroed system. TUx saves the previous solution,
                 ' which ElemMatrix and DtempCalc read.
@@ -1376,8 +1376,8 @@ Public Class Th2DCal4
                 Next
                 LoadSet(jstep)
                 tempc = "要素計算中   "
-                Th2DCom.TimCal(1, Timer1)
-                tempc = tempc & Timer1
+                Th2DCom.TimCal(1, timebuf)
+                tempc = tempc & timebuf
                 gr.Clear(Color.White)
                 gr.DrawString(tempc, fo, br, 1, 1)
                 kk = 0
@@ -1416,12 +1416,12 @@ Public Class Th2DCal4
 
                 If (Th2DCom.Nstep = 1) Then
                     ctime = ctime1
-                    dtemp1 = dtemp2
+                    simtime = simtime1
                 End If
                 ctime1 = ctime2
-                dtemp2 = dtime2
+                simtime1 = simtime2
                 ctime2 = Now
-                dtime2 = Th2DCom.TimeNew
+                simtime2 = Th2DCom.TimeNew
                 ' The 0.9999 tolerance lets a step that ends just short of the output time count
                 ' as reaching it, and TimeNew is snapped to it.
                 If (Th2DCom.TimeNew > 0.9999 * timen) Then
@@ -1447,7 +1447,7 @@ Public Class Th2DCal4
                         rr = timen
                     End If
                     If (Th2DCom.Nstep = 1) Then
-                        temp = dtemp2 - dtemp1 ''実績
+                        temp = simtime1 - simtime ''実績
                         If (temp >= Th2DCom.Dtime) Then
                             ectime = TimeLap(ctime, ctime1)
                         Else
@@ -1455,7 +1455,7 @@ Public Class Th2DCal4
                             ectime = TimeLap(ctime1, ctime2)
                         End If
                     Else
-                        temp = dtime2 - dtemp1
+                        temp = simtime2 - simtime
                         ectime = TimeLap(ctime, ctime2)
                     End If
                     ReqTime(rr, rcsum, temp, ectime)
@@ -1485,11 +1485,11 @@ Public Class Th2DCal4
                     End If
                 End If
                 If (Th2DCom.Nstep = 1) Then
-                    If (kpm > Th2DCom.Ntime) Then iteration = 1
+                    If (kpm > Th2DCom.Ntime) Then iend = 1
                 Else
-                    If (icycle > Th2DCom.Ncycle) Then iteration = 1
+                    If (icycle > Th2DCom.Ncycle) Then iend = 1
                 End If
-                If (iteration = 0) Then ''非定常繰り返し処理継続の場合
+                If (iend = 0) Then ''非定常繰り返し処理継続の場合
                     ' The time step only grows. It doubles when the full dtime1 was used and the
                     ' largest change was below half of DtempMax, and it is capped at tempopt.
                     ' Starting at 1 with tempopt 10 gives 1, 2, 4, 8, 10.
@@ -1500,20 +1500,20 @@ Public Class Th2DCal4
                             If (dtime1 > 0.999 * tempopt) Then dtime1 = tempopt
                         End If
                     End If
-                    dtempt = timen - Th2DCom.TimeNew
+                    trest = timen - Th2DCom.TimeNew
                     If (iterhalf = 0) Then
                         ' Shortens the step to land exactly on the next output time.
-                        If (dtempt < 1.001 * dtime1) Then
-                            Th2DCom.Dtime = dtempt
+                        If (trest < 1.001 * dtime1) Then
+                            Th2DCom.Dtime = trest
                         Else
                             Th2DCom.Dtime = dtime1
                         End If
                     Else ''新しいステップ開始時（計算間隔再設定）
                         ctime1 = Now
-                        dtemp2 = Th2DCom.TimeNew
+                        simtime1 = Th2DCom.TimeNew
                         ctime2 = ctime1
-                        dtime2 = 0.0#
-                        dtemp1 = dtemp2
+                        simtime2 = 0.0#
+                        simtime = simtime1
                         ctime = ctime1
                         Th2DCom.Dtime = Th2DCom.DtimeInit
                         dtime1 = Th2DCom.Dtime
@@ -1523,18 +1523,18 @@ Public Class Th2DCal4
                     If (Th2DCom.NMdivMax > 1 Or iterhalf > 0) Then iterhalf = 0
                 End If
                 tempc = "ﾙｰﾌﾟ終了   "
-                Th2DCom.TimCal(1, Timer1)
-                tempc = tempc & Timer1
+                Th2DCom.TimCal(1, timebuf)
+                tempc = tempc & timebuf
                 gr.Clear(Color.White)
                 gr.DrawString(tempc, fo, br, 1, 1)
-            Loop Until iteration = 1
+            Loop Until iend = 1
         End If
         '***************************************************************
         ''計算処理終了時処理
         ResFile4()
         ProgressBar1.Value = 100
-        Th2DCom.TimCal(1, Timer1)
-        tempc = "END   " & Timer1
+        Th2DCom.TimCal(1, timebuf)
+        tempc = "END   " & timebuf
         SwK.WriteLine(tempc)
         SwK.Close()
         Label1.Text = "計算終了！"
