@@ -75,7 +75,7 @@ Public Class Th2DCal4
         Dim vs As Double
         Dim vdx As Double
         Dim den As Double
-        Dim kden As Integer
+        Dim kmat As Integer
         Dim dj As Double
         Dim cond As Double
         Dim ts As Double
@@ -88,7 +88,7 @@ Public Class Th2DCal4
             Next
             TfE(j) = 0.0#
         Next
-        kden = Th2DCom.NumMat(ie)
+        kmat = Th2DCom.NumMat(ie)
         ki = 0
         For ig = 1 To Th2DCom.Ngaus
             vs = Th2DCom.PosGaus(ig)
@@ -105,12 +105,12 @@ Public Class Th2DCal4
                 ' TG(ki) is the temperature at this Gauss point. It is valid only after JacobElem
                 ' has run for the current ShapeFunc values, and it selects the material division.
                 tempg = TG(ki)
-                StateCalc(kden, kdiv, tempg)
-                dcap = Th2DCom.Rou(kden) * Th2DCom.Cspec(kden, kdiv)
+                StateCalc(kmat, kdiv, tempg)
+                dcap = Th2DCom.Rou(kmat) * Th2DCom.Cspec(kmat, kdiv)
                 If kind > 0 Then
                     dcap = dcap * Th2DCom.RateDumy
                 End If
-                cond = Th2DCom.Rlamda(kden, kdiv)
+                cond = Th2DCom.Rlamda(kmat, kdiv)
                 For j = 1 To Th2DCom.Nvar
                     For k = j To Th2DCom.Nvar
                         vdx = cond * (Dx(j) * Dx(k) + Dy(j) * Dy(k)) * ESum
@@ -240,7 +240,7 @@ Public Class Th2DCal4
         Dim ka As Integer
         Dim tempmax As Single
         Dim tempmin2 As Single
-        Dim kd As Single
+        Dim pflux As Single
         ' Records the initial extremes. KTempCond is 1 when the initial minimum is below the lower
         ' limit and −1 when the maximum is above the upper limit. It returns to 0 if any flux
         ' value of the matching sign appears in any step.
@@ -272,12 +272,12 @@ Public Class Th2DCal4
             If (KTempCond <> 0 And Th2DCom.Nflux > 0) Then
                 For i = 1 To Th2DCom.Nflux
                     For j = 1 To Th2DCom.Nstep
-                        kd = Th2DCom.Pnorm(i, j)
-                        If (KTempCond > 0 And kd > 0) Then
+                        pflux = Th2DCom.Pnorm(i, j)
+                        If (KTempCond > 0 And pflux > 0) Then
                             KTempCond = 0
                             Exit For
                         End If
-                        If (KTempCond < 0 And kd < 0) Then
+                        If (KTempCond < 0 And pflux < 0) Then
                             KTempCond = 0
                             Exit For
                         End If
@@ -310,23 +310,23 @@ Public Class Th2DCal4
             YG(kg) = YG(kg) + Th2DCom.YE(i) * Shape(i)
             TG(kg) = TG(kg) + TE(i) * Shape(i)
         Next
-        Dim d0 As Single
-        Dim d1 As Single
-        Dim d2 As Single
-        Dim d3 As Single
+        Dim dxds As Single
+        Dim dyds As Single
+        Dim dxdt As Single
+        Dim dydt As Single
         Dim tempc As String
-        d0 = 0.0#
-        d1 = 0.0#
-        d2 = 0.0#
-        d3 = 0.0#
+        dxds = 0.0#
+        dyds = 0.0#
+        dxdt = 0.0#
+        dydt = 0.0#
 
         For i = 1 To 8
-            d0 = d0 + Ds(i) * Th2DCom.XE(i)
-            d1 = d1 + Ds(i) * Th2DCom.YE(i)
-            d2 = d2 + Dt(i) * Th2DCom.XE(i)
-            d3 = d3 + Dt(i) * Th2DCom.YE(i)
+            dxds = dxds + Ds(i) * Th2DCom.XE(i)
+            dyds = dyds + Ds(i) * Th2DCom.YE(i)
+            dxdt = dxdt + Dt(i) * Th2DCom.XE(i)
+            dydt = dydt + Dt(i) * Th2DCom.YE(i)
         Next
-        dj = d0 * d3 - d1 * d2
+        dj = dxds * dydt - dyds * dxdt
         ' A clockwise node order in x-y gives a negative determinant. End stops the whole program,
         ' not just this form.
         If dj <= 0 Then
@@ -340,10 +340,10 @@ Public Class Th2DCal4
         Dim dj2 As Single
         Dim dj3 As Single
         Dim dj4 As Single
-        dj1 = d3 / dj
-        dj2 = -d1 / dj
-        dj3 = -d2 / dj
-        dj4 = d0 / dj
+        dj1 = dydt / dj
+        dj2 = -dyds / dj
+        dj3 = -dxdt / dj
+        dj4 = dxds / dj
         For i = 1 To 8
             Dx(i) = dj1 * Ds(i) + dj2 * Dt(i)
             Dy(i) = dj3 * Ds(i) + dj4 * Dt(i)
@@ -399,7 +399,7 @@ Public Class Th2DCal4
         Dim kn As Integer
         Dim qow As Double
         Dim dj As Double
-        Dim vdx As Double
+        Dim vs As Double
         Dim ts As Double
         Dim cs As Double
         For k = 1 To Th2DCom.Nqint
@@ -415,11 +415,11 @@ Public Class Th2DCal4
             Next
             kjg = 0
             For ig = 1 To Th2DCom.Ngaus
-                vdx = Th2DCom.PosGaus(ig)
+                vs = Th2DCom.PosGaus(ig)
                 For jg = 1 To Th2DCom.Ngaus
                     ts = Th2DCom.PosGaus(jg)
                     kjg = kjg + 1
-                    ShapeFunc(vdx, ts)
+                    ShapeFunc(vs, ts)
                     JacobElem(ki, kjg, dj)
                     cs = dj * Th2DCom.WeightG(ig) * Th2DCom.WeightG(jg)
                     If Th2DCom.Ntype = 4 Then
@@ -455,7 +455,7 @@ Public Class Th2DCal4
         Dim ds2 As Double
         Dim sigma As Double
         Dim fa As Double
-        Dim te22 As Double
+        Dim epss2 As Double
         Dim ka() As Integer
         Dim ka2() As Integer
         Dim Ria(2) As Double
@@ -483,7 +483,7 @@ Public Class Th2DCal4
                     TE(i) = Th2DCom.Tu(Th2DCom.Kcomp(ka(i)))
                 Next
                 For j2 = backm + 1 To Th2DCom.NumRad(k)
-                    te22 = Th2DCom.EpsRad(k, j2)
+                    epss2 = Th2DCom.EpsRad(k, j2)
                     For i = 1 To 3
                         ka2(i) = Th2DCom.MemRad(k, j2, i)
                         XE2(i) = Th2DCom.X(ka2(i))
@@ -523,7 +523,7 @@ Public Class Th2DCal4
                             ' Series resistance of two grey surfaces: surface 1, the view factor,
                             ' then surface 2. An emissivity of zero makes fa infinite in Double
                             ' arithmetic, so ts6 becomes 0 and the pair exchanges nothing.
-                            fa = (1.0# - epss) / (epss * ds) + 1.0# / ts5 + (1.0# - te22) / (te22 * ds2)
+                            fa = (1.0# - epss) / (epss * ds) + 1.0# / ts5 + (1.0# - epss2) / (epss2 * ds2)
                             ts6 = sigma / fa
 
                             For m1 = 1 To 3
@@ -1148,7 +1148,7 @@ Public Class Th2DCal4
     Private Sub VectorCalc(ByVal kind As Integer, ByVal ig As Integer, ByRef snbuf() As Double)
         Dim ds As Double
         Dim i As Integer
-        Dim vdx As Double
+        Dim vs As Double
         Dim b1 As Double
         Dim b2 As Double
         Dim ds2 As Double
@@ -1159,13 +1159,13 @@ Public Class Th2DCal4
 
         '計算は、セグメントのガウス点Pの両端Q,Rで実施
         epss = 0.01 ''ガウス点QとRをどの程度両端に寄せるか
-        vdx = Th2DCom.PosGaus(ig)
+        vs = Th2DCom.PosGaus(ig)
         For i = 1 To 2
             Select Case i
                 Case 1
-                    ts = vdx - epss
+                    ts = vs - epss
                 Case 2
-                    ts = vdx + epss
+                    ts = vs + epss
             End Select
             If (kind = 0) Then ''左側の場合
                 SideJacobS(ig, ts, b1, b2, ds)
