@@ -1126,7 +1126,6 @@ Public Class Th2DCal4
     Private Function TimeLap(ByVal date1 As DateTime, ByVal date2 As DateTime) As Single
         Dim sec1 As Single
         Dim sec2 As Single
-        Dim dlap As Single
 
         If (date1.Date <> date2.Date) Then
             sec2 = 86400.0#
@@ -1137,8 +1136,7 @@ Public Class Th2DCal4
         sec1 = sec1 + CSng(0.001 * date1.Millisecond)
         sec2 = sec2 + (3600 * date2.Hour) + (60 * date2.Minute) + date2.Second
         sec2 = sec2 + CSng(0.001 * date2.Millisecond)
-        dlap = sec2 - sec1
-        TimeLap = dlap
+        TimeLap = sec2 - sec1
     End Function
     ''' <summary>
     ''' Normal of the segment at Gauss point ig, taken from the chord between s−0.01 and s+0.01. The
