@@ -843,7 +843,7 @@ Module Th2DCom
     ''' </summary>
     Sub MousePointSearch(ByVal k1 As Integer, ByVal k2 As Integer, ByRef kp As Integer, ByVal xb As Single, ByVal yb As Single)
         Dim i, n3, j As Integer
-        Dim temp6, dx, dy, d99 As Single
+        Dim dmin, dx, dy, dist2 As Single
         Dim leb() As Integer
         ReDim leb(Npoint)
         kp = 0
@@ -855,9 +855,9 @@ Module Th2DCom
                     If leb(n3) = 0 Then
                         leb(n3) = 1
                         dx = X(n3) - xb : dy = Y(n3) - yb
-                        d99 = dx * dx + dy * dy
-                        If kp = 0 Or d99 < temp6 Then
-                            kp = n3 : temp6 = d99
+                        dist2 = dx * dx + dy * dy
+                        If kp = 0 Or dist2 < dmin Then
+                            kp = n3 : dmin = dist2
                         End If
                     End If
                 Next
