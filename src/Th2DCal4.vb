@@ -464,9 +464,9 @@ Public Class Th2DCal4
         Dim vd2(2) As Double
         Dim ts1 As Double
         Dim ts2 As Double
-        Dim ts5 As Double
-        Dim ts6 As Double
-        Dim ts7 As Double
+        Dim vfarea As Double
+        Dim rcoef As Double
+        Dim vfac As Double
         Dim minview As Double
 
         ReDim ka(3)
@@ -512,19 +512,19 @@ Public Class Th2DCal4
                             ' sigma still holds the squared distance from VectorCalG at this
                             ' point. It is overwritten on the next line with the linearised
                             ' radiation coefficient, so these two lines must stay in this order.
-                            ' ts7 is cos1·cos2/(π r²)·ds2, and ts5 = ds·ts7 is this pair's
+                            ' vfac is cos1·cos2/(π r²)·ds2, and vfarea = ds·vfac is this pair's
                             ' area-weighted view factor.
-                            ts7 = Ria(1) * Ria(2) / (Pai * sigma) * ds2
-                            ts5 = ds * ts7
+                            vfac = Ria(1) * Ria(2) / (Pai * sigma) * ds2
+                            vfarea = ds * vfac
                             ' Linearises the fourth-power exchange: σ(T1⁴−T2⁴) =
                             ' σ(T1+T2)(T1²+T2²)(T1−T2). The bracketed factor goes into the matrix
                             ' and the load, so both are built from the current temperatures.
                             sigma = Th2DCom.SigmaG * (TG(i) + TG2(i2)) * (TG(i) ^ 2 + TG2(i2) ^ 2)
                             ' Series resistance of two grey surfaces: surface 1, the view factor,
                             ' then surface 2. An emissivity of zero makes fa infinite in Double
-                            ' arithmetic, so ts6 becomes 0 and the pair exchanges nothing.
-                            fa = (1.0# - epss) / (epss * ds) + 1.0# / ts5 + (1.0# - epss2) / (epss2 * ds2)
-                            ts6 = sigma / fa
+                            ' arithmetic, so rcoef becomes 0 and the pair exchanges nothing.
+                            fa = (1.0# - epss) / (epss * ds) + 1.0# / vfarea + (1.0# - epss2) / (epss2 * ds2)
+                            rcoef = sigma / fa
 
                             For m1 = 1 To 3
                                 For m2 = m1 To 3
@@ -535,10 +535,10 @@ Public Class Th2DCal4
                                         ks = kf
                                         kf = kg
                                     End If
-                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + ts6 * Shape(m1) * Shape(m2)
+                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + rcoef * Shape(m1) * Shape(m2)
                                 Next
                                 ks = Th2DCom.Kcomp(ka(m1))
-                                Tf(ks) = Tf(ks) + ts6 * Shape(m1) * TG2(i2)
+                                Tf(ks) = Tf(ks) + rcoef * Shape(m1) * TG2(i2)
                             Next
 
                             For m1 = 1 To 3
@@ -550,10 +550,10 @@ Public Class Th2DCal4
                                         ks = kf
                                         kf = kg
                                     End If
-                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + ts6 * Shape2(m1) * Shape2(m2)
+                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + rcoef * Shape2(m1) * Shape2(m2)
                                 Next
                                 ks = Th2DCom.Kcomp(ka2(m1))
-                                Tf(ks) = Tf(ks) + ts6 * Shape2(m1) * TG(i)
+                                Tf(ks) = Tf(ks) + rcoef * Shape2(m1) * TG(i)
                             Next
 
                         Next
