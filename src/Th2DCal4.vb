@@ -75,7 +75,7 @@ Public Class Th2DCal4
         Dim vs As Double
         Dim vdx As Double
         Dim den As Double
-        Dim kden As Integer
+        Dim kmat As Integer
         Dim dj As Double
         Dim cond As Double
         Dim ts As Double
@@ -88,7 +88,7 @@ Public Class Th2DCal4
             Next
             TfE(j) = 0.0#
         Next
-        kden = Th2DCom.NumMat(ie)
+        kmat = Th2DCom.NumMat(ie)
         ki = 0
         For ig = 1 To Th2DCom.Ngaus
             vs = Th2DCom.PosGaus(ig)
@@ -98,19 +98,19 @@ Public Class Th2DCal4
                 ShapeFunc(vs, ts)
                 JacobElem(ie, ki, dj)
                 ESum = dj * Th2DCom.WeightG(ig) * Th2DCom.WeightG(jg)
-                ' Ntype 4 weights by 2π times the x coordinate of the Gauss point (6.283185 = 2π).
+                ' Ntype 4 weights by 2π times the x coordinate of the Gauss point.
                 If Th2DCom.Ntype = 4 Then
-                    ESum = ESum * 6.283185! * XG(ki)
+                    ESum = ESum * Dpai * XG(ki)
                 End If
                 ' TG(ki) is the temperature at this Gauss point. It is valid only after JacobElem
                 ' has run for the current ShapeFunc values, and it selects the material division.
                 tempg = TG(ki)
-                StateCalc(kden, kdiv, tempg)
-                dcap = Th2DCom.Rou(kden) * Th2DCom.Cspec(kden, kdiv)
+                StateCalc(kmat, kdiv, tempg)
+                dcap = Th2DCom.Rou(kmat) * Th2DCom.Cspec(kmat, kdiv)
                 If kind > 0 Then
                     dcap = dcap * Th2DCom.RateDumy
                 End If
-                cond = Th2DCom.Rlamda(kden, kdiv)
+                cond = Th2DCom.Rlamda(kmat, kdiv)
                 For j = 1 To Th2DCom.Nvar
                     For k = j To Th2DCom.Nvar
                         vdx = cond * (Dx(j) * Dx(k) + Dy(j) * Dy(k)) * ESum
@@ -240,7 +240,7 @@ Public Class Th2DCal4
         Dim ka As Integer
         Dim tempmax As Single
         Dim tempmin2 As Single
-        Dim kd As Single
+        Dim pflux As Single
         ' Records the initial extremes. KTempCond is 1 when the initial minimum is below the lower
         ' limit and −1 when the maximum is above the upper limit. It returns to 0 if any flux
         ' value of the matching sign appears in any step.
@@ -272,12 +272,12 @@ Public Class Th2DCal4
             If (KTempCond <> 0 And Th2DCom.Nflux > 0) Then
                 For i = 1 To Th2DCom.Nflux
                     For j = 1 To Th2DCom.Nstep
-                        kd = Th2DCom.Pnorm(i, j)
-                        If (KTempCond > 0 And kd > 0) Then
+                        pflux = Th2DCom.Pnorm(i, j)
+                        If (KTempCond > 0 And pflux > 0) Then
                             KTempCond = 0
                             Exit For
                         End If
-                        If (KTempCond < 0 And kd < 0) Then
+                        If (KTempCond < 0 And pflux < 0) Then
                             KTempCond = 0
                             Exit For
                         End If
@@ -310,40 +310,40 @@ Public Class Th2DCal4
             YG(kg) = YG(kg) + Th2DCom.YE(i) * Shape(i)
             TG(kg) = TG(kg) + TE(i) * Shape(i)
         Next
-        Dim d0 As Single
-        Dim d1 As Single
-        Dim d2 As Single
-        Dim d3 As Single
+        Dim dxds As Single
+        Dim dyds As Single
+        Dim dxdt As Single
+        Dim dydt As Single
         Dim tempc As String
-        d0 = 0.0#
-        d1 = 0.0#
-        d2 = 0.0#
-        d3 = 0.0#
+        dxds = 0.0#
+        dyds = 0.0#
+        dxdt = 0.0#
+        dydt = 0.0#
 
         For i = 1 To 8
-            d0 = d0 + Ds(i) * Th2DCom.XE(i)
-            d1 = d1 + Ds(i) * Th2DCom.YE(i)
-            d2 = d2 + Dt(i) * Th2DCom.XE(i)
-            d3 = d3 + Dt(i) * Th2DCom.YE(i)
+            dxds = dxds + Ds(i) * Th2DCom.XE(i)
+            dyds = dyds + Ds(i) * Th2DCom.YE(i)
+            dxdt = dxdt + Dt(i) * Th2DCom.XE(i)
+            dydt = dydt + Dt(i) * Th2DCom.YE(i)
         Next
-        dj = d0 * d3 - d1 * d2
+        dj = dxds * dydt - dyds * dxdt
         ' A clockwise node order in x-y gives a negative determinant. End stops the whole program,
         ' not just this form.
         If dj <= 0 Then
             tempc = "計算実行エラー"
             MsgBox("要素" & LTrim(Str(ie)) & "（ガウス点" & LTrim(Str(kg)) & _
             "）でヤコビアン面積が負か０になりました。", _
-            0, tempc)
+            MsgBoxStyle.OkOnly, tempc)
             End
         End If
         Dim dj1 As Single
         Dim dj2 As Single
         Dim dj3 As Single
         Dim dj4 As Single
-        dj1 = d3 / dj
-        dj2 = -d1 / dj
-        dj3 = -d2 / dj
-        dj4 = d0 / dj
+        dj1 = dydt / dj
+        dj2 = -dyds / dj
+        dj3 = -dxdt / dj
+        dj4 = dxds / dj
         For i = 1 To 8
             Dx(i) = dj1 * Ds(i) + dj2 * Dt(i)
             Dy(i) = dj3 * Ds(i) + dj4 * Dt(i)
@@ -399,7 +399,7 @@ Public Class Th2DCal4
         Dim kn As Integer
         Dim qow As Double
         Dim dj As Double
-        Dim vdx As Double
+        Dim vs As Double
         Dim ts As Double
         Dim cs As Double
         For k = 1 To Th2DCom.Nqint
@@ -415,15 +415,15 @@ Public Class Th2DCal4
             Next
             kjg = 0
             For ig = 1 To Th2DCom.Ngaus
-                vdx = Th2DCom.PosGaus(ig)
+                vs = Th2DCom.PosGaus(ig)
                 For jg = 1 To Th2DCom.Ngaus
                     ts = Th2DCom.PosGaus(jg)
                     kjg = kjg + 1
-                    ShapeFunc(vdx, ts)
+                    ShapeFunc(vs, ts)
                     JacobElem(ki, kjg, dj)
                     cs = dj * Th2DCom.WeightG(ig) * Th2DCom.WeightG(jg)
                     If Th2DCom.Ntype = 4 Then
-                        cs = cs * 6.283185! * XG(kjg)
+                        cs = cs * Dpai * XG(kjg)
                     End If
                     For i = 1 To 8
                         Qq(i) = Qq(i) + qow * Shape(i) * cs
@@ -455,7 +455,7 @@ Public Class Th2DCal4
         Dim ds2 As Double
         Dim sigma As Double
         Dim fa As Double
-        Dim te22 As Double
+        Dim epss2 As Double
         Dim ka() As Integer
         Dim ka2() As Integer
         Dim Ria(2) As Double
@@ -464,9 +464,9 @@ Public Class Th2DCal4
         Dim vd2(2) As Double
         Dim ts1 As Double
         Dim ts2 As Double
-        Dim ts5 As Double
-        Dim ts6 As Double
-        Dim ts7 As Double
+        Dim vfarea As Double
+        Dim rcoef As Double
+        Dim vfac As Double
         Dim minview As Double
 
         ReDim ka(3)
@@ -483,7 +483,7 @@ Public Class Th2DCal4
                     TE(i) = Th2DCom.Tu(Th2DCom.Kcomp(ka(i)))
                 Next
                 For j2 = backm + 1 To Th2DCom.NumRad(k)
-                    te22 = Th2DCom.EpsRad(k, j2)
+                    epss2 = Th2DCom.EpsRad(k, j2)
                     For i = 1 To 3
                         ka2(i) = Th2DCom.MemRad(k, j2, i)
                         XE2(i) = Th2DCom.X(ka2(i))
@@ -512,19 +512,19 @@ Public Class Th2DCal4
                             ' sigma still holds the squared distance from VectorCalG at this
                             ' point. It is overwritten on the next line with the linearised
                             ' radiation coefficient, so these two lines must stay in this order.
-                            ' ts7 is cos1·cos2/(π r²)·ds2, and ts5 = ds·ts7 is this pair's
+                            ' vfac is cos1·cos2/(π r²)·ds2, and vfarea = ds·vfac is this pair's
                             ' area-weighted view factor.
-                            ts7 = Ria(1) * Ria(2) / (3.141593! * sigma) * ds2
-                            ts5 = ds * ts7
+                            vfac = Ria(1) * Ria(2) / (Pai * sigma) * ds2
+                            vfarea = ds * vfac
                             ' Linearises the fourth-power exchange: σ(T1⁴−T2⁴) =
                             ' σ(T1+T2)(T1²+T2²)(T1−T2). The bracketed factor goes into the matrix
                             ' and the load, so both are built from the current temperatures.
                             sigma = Th2DCom.SigmaG * (TG(i) + TG2(i2)) * (TG(i) ^ 2 + TG2(i2) ^ 2)
                             ' Series resistance of two grey surfaces: surface 1, the view factor,
                             ' then surface 2. An emissivity of zero makes fa infinite in Double
-                            ' arithmetic, so ts6 becomes 0 and the pair exchanges nothing.
-                            fa = (1.0# - epss) / (epss * ds) + 1.0# / ts5 + (1.0# - te22) / (te22 * ds2)
-                            ts6 = sigma / fa
+                            ' arithmetic, so rcoef becomes 0 and the pair exchanges nothing.
+                            fa = (1.0# - epss) / (epss * ds) + 1.0# / vfarea + (1.0# - epss2) / (epss2 * ds2)
+                            rcoef = sigma / fa
 
                             For m1 = 1 To 3
                                 For m2 = m1 To 3
@@ -535,10 +535,10 @@ Public Class Th2DCal4
                                         ks = kf
                                         kf = kg
                                     End If
-                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + ts6 * Shape(m1) * Shape(m2)
+                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + rcoef * Shape(m1) * Shape(m2)
                                 Next
                                 ks = Th2DCom.Kcomp(ka(m1))
-                                Tf(ks) = Tf(ks) + ts6 * Shape(m1) * TG2(i2)
+                                Tf(ks) = Tf(ks) + rcoef * Shape(m1) * TG2(i2)
                             Next
 
                             For m1 = 1 To 3
@@ -550,10 +550,10 @@ Public Class Th2DCal4
                                         ks = kf
                                         kf = kg
                                     End If
-                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + ts6 * Shape2(m1) * Shape2(m2)
+                                    Tk(ks, kf - ks + 1) = Tk(ks, kf - ks + 1) + rcoef * Shape2(m1) * Shape2(m2)
                                 Next
                                 ks = Th2DCom.Kcomp(ka2(m1))
-                                Tf(ks) = Tf(ks) + ts6 * Shape2(m1) * TG(i)
+                                Tf(ks) = Tf(ks) + rcoef * Shape2(m1) * TG(i)
                             Next
 
                         Next
@@ -819,43 +819,43 @@ Public Class Th2DCal4
     Private Sub ShapeFunc(ByVal s As Double, ByVal t As Double)
         Dim s2 As Double
         Dim t2 As Double
-        Dim s1 As Double
-        Dim t1 As Double
         Dim ss As Double
         Dim tt As Double
+        Dim sst As Double
+        Dim sts As Double
         Dim st As Double
-        Dim vd As Double
-        s1 = s * s
+        Dim stst As Double
+        ss = s * s
         s2 = s * 2.0#
-        t1 = t * t
+        tt = t * t
         t2 = t * 2.0#
-        ss = s1 * t
-        tt = s * t1
+        sst = ss * t
+        sts = s * tt
         st = s * t
-        vd = st * 2.0#
-        Shape(1) = (-1.0# + st + s1 + t1 - ss - tt) / 4.0#
-        Shape(2) = (1.0# - t - s1 + ss) / 2.0#
-        Shape(3) = (-1.0# - st + s1 + t1 - ss + tt) / 4.0#
-        Shape(4) = (1.0# + s - t1 - tt) / 2.0#
-        Shape(5) = (-1.0# + st + s1 + t1 + ss + tt) / 4.0#
-        Shape(6) = (1.0# + t - s1 - ss) / 2.0#
-        Shape(7) = (-1.0# - st + s1 + t1 + ss - tt) / 4.0#
-        Shape(8) = (1.0# - s - t1 + tt) / 2.0#
-        Ds(1) = (t + s2 - vd - t1) / 4.0#
+        stst = st * 2.0#
+        Shape(1) = (-1.0# + st + ss + tt - sst - sts) / 4.0#
+        Shape(2) = (1.0# - t - ss + sst) / 2.0#
+        Shape(3) = (-1.0# - st + ss + tt - sst + sts) / 4.0#
+        Shape(4) = (1.0# + s - tt - sts) / 2.0#
+        Shape(5) = (-1.0# + st + ss + tt + sst + sts) / 4.0#
+        Shape(6) = (1.0# + t - ss - sst) / 2.0#
+        Shape(7) = (-1.0# - st + ss + tt + sst - sts) / 4.0#
+        Shape(8) = (1.0# - s - tt + sts) / 2.0#
+        Ds(1) = (t + s2 - stst - tt) / 4.0#
         Ds(2) = -s + st
-        Ds(3) = (-t + s2 - vd + t1) / 4.0#
-        Ds(4) = (1.0# - t1) / 2.0#
-        Ds(5) = (t + s2 + vd + t1) / 4.0#
+        Ds(3) = (-t + s2 - stst + tt) / 4.0#
+        Ds(4) = (1.0# - tt) / 2.0#
+        Ds(5) = (t + s2 + stst + tt) / 4.0#
         Ds(6) = -s - st
-        Ds(7) = (-t + s2 + vd - t1) / 4.0#
-        Ds(8) = (-1.0# + t1) / 2.0#
-        Dt(1) = (s + t2 - s1 - vd) / 4.0#
-        Dt(2) = (-1.0# + s1) / 2.0#
-        Dt(3) = (-s + t2 - s1 + vd) / 4.0#
+        Ds(7) = (-t + s2 + stst - tt) / 4.0#
+        Ds(8) = (-1.0# + tt) / 2.0#
+        Dt(1) = (s + t2 - ss - stst) / 4.0#
+        Dt(2) = (-1.0# + ss) / 2.0#
+        Dt(3) = (-s + t2 - ss + stst) / 4.0#
         Dt(4) = -t - st
-        Dt(5) = (s + t2 + s1 + vd) / 4.0#
-        Dt(6) = (1.0# - s1) / 2.0#
-        Dt(7) = (-s + t2 + s1 - vd) / 4.0#
+        Dt(5) = (s + t2 + ss + stst) / 4.0#
+        Dt(6) = (1.0# - ss) / 2.0#
+        Dt(7) = (-s + t2 + ss - stst) / 4.0#
         Dt(8) = -t + st
     End Sub
 
@@ -894,7 +894,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(wx ^ 2 + wy ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG(ig)
+            dj = dj * Dpai * XG(ig)
         End If
     End Sub
     ''' <summary>
@@ -931,7 +931,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(wx ^ 2 + wy ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG2(ig)
+            dj = dj * Dpai * XG2(ig)
         End If
     End Sub
     ''' <summary>
@@ -940,12 +940,12 @@ Public Class Th2DCal4
     Private Sub SideJacobS(ByVal ig As Integer, ByVal s As Double, ByRef b1 As Double, ByRef b2 As Double, ByRef dj As Double)
         Dim i As Integer
         Dim s2 As Double
-        Dim s1 As Double
+        Dim ss As Double
         s2 = s * 2.0#
-        s1 = s * s
-        Shape(1) = (-s + s1) / 2.0#
-        Shape(2) = 1.0# - s1
-        Shape(3) = (s + s1) / 2.0#
+        ss = s * s
+        Shape(1) = (-s + ss) / 2.0#
+        Shape(2) = 1.0# - ss
+        Shape(3) = (s + ss) / 2.0#
         Ds(1) = (-1.0# + s2) / 2.0#
         Ds(2) = -s2
         Ds(3) = (1.0# + s2) / 2.0#
@@ -961,18 +961,18 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(b1 ^ 2 + b2 ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG(ig)
+            dj = dj * Dpai * XG(ig)
         End If
     End Sub
     Private Sub SideJacobS2(ByVal ig As Integer, ByVal s As Double, ByRef b1 As Double, ByRef b2 As Double, ByRef dj As Double)
         Dim i As Integer
         Dim s2 As Double
-        Dim s1 As Double
+        Dim ss As Double
         s2 = s * 2.0#
-        s1 = s * s
-        Shape2(1) = (-s + s1) / 2.0#
-        Shape2(2) = 1.0# - s1
-        Shape2(3) = (s + s1) / 2.0#
+        ss = s * s
+        Shape2(1) = (-s + ss) / 2.0#
+        Shape2(2) = 1.0# - ss
+        Shape2(3) = (s + ss) / 2.0#
         Ds(1) = (-1.0# + s2) / 2.0#
         Ds(2) = -s2
         Ds(3) = (1.0# + s2) / 2.0#
@@ -988,7 +988,7 @@ Public Class Th2DCal4
         Next
         dj = Math.Sqrt(b1 ^ 2 + b2 ^ 2) * Th2DCom.WeightG(ig)
         If Th2DCom.Ntype = 4 Then
-            dj = dj * 6.283185! * XG2(ig)
+            dj = dj * Dpai * XG2(ig)
         End If
     End Sub
     Private Sub Solver1(ByVal mb As Integer)
@@ -1126,7 +1126,6 @@ Public Class Th2DCal4
     Private Function TimeLap(ByVal date1 As DateTime, ByVal date2 As DateTime) As Single
         Dim sec1 As Single
         Dim sec2 As Single
-        Dim dlap As Single
 
         If (date1.Date <> date2.Date) Then
             sec2 = 86400.0#
@@ -1137,8 +1136,7 @@ Public Class Th2DCal4
         sec1 = sec1 + CSng(0.001 * date1.Millisecond)
         sec2 = sec2 + (3600 * date2.Hour) + (60 * date2.Minute) + date2.Second
         sec2 = sec2 + CSng(0.001 * date2.Millisecond)
-        dlap = sec2 - sec1
-        TimeLap = dlap
+        TimeLap = sec2 - sec1
     End Function
     ''' <summary>
     ''' Normal of the segment at Gauss point ig, taken from the chord between s−0.01 and s+0.01. The
@@ -1148,7 +1146,7 @@ Public Class Th2DCal4
     Private Sub VectorCalc(ByVal kind As Integer, ByVal ig As Integer, ByRef snbuf() As Double)
         Dim ds As Double
         Dim i As Integer
-        Dim vdx As Double
+        Dim vs As Double
         Dim b1 As Double
         Dim b2 As Double
         Dim ds2 As Double
@@ -1159,13 +1157,13 @@ Public Class Th2DCal4
 
         '計算は、セグメントのガウス点Pの両端Q,Rで実施
         epss = 0.01 ''ガウス点QとRをどの程度両端に寄せるか
-        vdx = Th2DCom.PosGaus(ig)
+        vs = Th2DCom.PosGaus(ig)
         For i = 1 To 2
             Select Case i
                 Case 1
-                    ts = vdx - epss
+                    ts = vs - epss
                 Case 2
-                    ts = vdx + epss
+                    ts = vs + epss
             End Select
             If (kind = 0) Then ''左側の場合
                 SideJacobS(ig, ts, b1, b2, ds)
@@ -1214,7 +1212,7 @@ Public Class Th2DCal4
     ''' </summary>
     Private Sub Th2DCal4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim tempc As String
-        Dim Timer1 As String
+        Dim timebuf As String
         Dim kef As Integer
         Dim i As Integer
         Dim nstart As Integer
@@ -1227,7 +1225,7 @@ Public Class Th2DCal4
         Dim icycle As Integer
         Dim nextcy As Integer
         Dim iterhalf As Integer
-        Dim iteration As Integer
+        Dim iend As Integer
         Dim ectime As Single
         Dim mb As Integer
         Dim rpn1 As Single
@@ -1247,18 +1245,18 @@ Public Class Th2DCal4
         Dim ctime2 As DateTime
         Dim tempopt As Double
         Dim dtempx As Double
-        Dim dtemp1 As Double
-        Dim dtemp2 As Double
+        Dim simtime As Double
+        Dim simtime1 As Double
         Dim dtime1 As Double
-        Dim dtime2 As Double
-        Dim dtempt As Double
+        Dim simtime2 As Double
+        Dim trest As Double
 
         gr = PictureBox2.CreateGraphics
         fo = New Font("ＭＳ ゴシック", 9)
         br = New SolidBrush(Color.Black)
-        Timer1 = ""
+        timebuf = ""
         Me.Show()
-        Call Th2DCom.TimCal(0, Timer1)
+        Call Th2DCom.TimCal(0, timebuf)
         Label1.Text = "計算実施中！"
         Label2.Text = "しばらくお待ちください。"
         Label3.Text = ""
@@ -1268,8 +1266,8 @@ Public Class Th2DCal4
         Fw2 = 100.0#
         ResFile1U()
         tempc = "初期設定処理  "
-        Th2DCom.TimCal(1, Timer1)
-        tempc = tempc & Timer1
+        Th2DCom.TimCal(1, timebuf)
+        tempc = tempc & timebuf
         gr.Clear(Color.White)
         gr.DrawString(tempc, fo, br, 1, 1)
         Dim xinew(Th2DCom.Npoint) As Single
@@ -1291,8 +1289,8 @@ Public Class Th2DCal4
             ''定常解析の場合'条件は、sub inputdata 参照ステップ数は１固定
             LoadSet(1)
             tempc = "要素計算中   "
-            Th2DCom.TimCal(1, Timer1)
-            tempc = tempc & Timer1
+            Th2DCom.TimCal(1, timebuf)
+            tempc = tempc & timebuf
             gr.Clear(Color.White)
             gr.DrawString(tempc, fo, br, 1, 1)
             Application.DoEvents()
@@ -1344,9 +1342,9 @@ Public Class Th2DCal4
             jstep = 0
             ResFile3(kpm, icycle, jstep)
             ctime1 = Now
-            dtemp2 = 0.0#
+            simtime1 = 0.0#
             ctime2 = ctime1
-            dtime2 = 0.0#
+            simtime2 = 0.0#
             kpm = 1
             icycle = 1
             Th2DCom.Dtime = Th2DCom.DtimeInit
@@ -1356,14 +1354,14 @@ Public Class Th2DCal4
             Else
                 tempopt = Th2DCom.TimeStep(1)
                 nextcy = Th2DCom.Idcycle
-                dtemp1 = 0.0#
+                simtime = 0.0#
                 ctime = ctime1
             End If
             Th2DCom.TimeNew = Th2DCom.Dtime
             timen = tempopt
             iterhalf = 0
             jstep = 1
-            iteration = 0
+            iend = 0
             Do
                 ' Each time step starts from a zeroed system. TUx saves the previous solution,
                 ' which ElemMatrix and DtempCalc read.
@@ -1376,8 +1374,8 @@ Public Class Th2DCal4
                 Next
                 LoadSet(jstep)
                 tempc = "要素計算中   "
-                Th2DCom.TimCal(1, Timer1)
-                tempc = tempc & Timer1
+                Th2DCom.TimCal(1, timebuf)
+                tempc = tempc & timebuf
                 gr.Clear(Color.White)
                 gr.DrawString(tempc, fo, br, 1, 1)
                 kk = 0
@@ -1416,12 +1414,12 @@ Public Class Th2DCal4
 
                 If (Th2DCom.Nstep = 1) Then
                     ctime = ctime1
-                    dtemp1 = dtemp2
+                    simtime = simtime1
                 End If
                 ctime1 = ctime2
-                dtemp2 = dtime2
+                simtime1 = simtime2
                 ctime2 = Now
-                dtime2 = Th2DCom.TimeNew
+                simtime2 = Th2DCom.TimeNew
                 ' The 0.9999 tolerance lets a step that ends just short of the output time count
                 ' as reaching it, and TimeNew is snapped to it.
                 If (Th2DCom.TimeNew > 0.9999 * timen) Then
@@ -1447,7 +1445,7 @@ Public Class Th2DCal4
                         rr = timen
                     End If
                     If (Th2DCom.Nstep = 1) Then
-                        temp = dtemp2 - dtemp1 ''実績
+                        temp = simtime1 - simtime ''実績
                         If (temp >= Th2DCom.Dtime) Then
                             ectime = TimeLap(ctime, ctime1)
                         Else
@@ -1455,7 +1453,7 @@ Public Class Th2DCal4
                             ectime = TimeLap(ctime1, ctime2)
                         End If
                     Else
-                        temp = dtime2 - dtemp1
+                        temp = simtime2 - simtime
                         ectime = TimeLap(ctime, ctime2)
                     End If
                     ReqTime(rr, rcsum, temp, ectime)
@@ -1485,11 +1483,11 @@ Public Class Th2DCal4
                     End If
                 End If
                 If (Th2DCom.Nstep = 1) Then
-                    If (kpm > Th2DCom.Ntime) Then iteration = 1
+                    If (kpm > Th2DCom.Ntime) Then iend = 1
                 Else
-                    If (icycle > Th2DCom.Ncycle) Then iteration = 1
+                    If (icycle > Th2DCom.Ncycle) Then iend = 1
                 End If
-                If (iteration = 0) Then ''非定常繰り返し処理継続の場合
+                If (iend = 0) Then ''非定常繰り返し処理継続の場合
                     ' The time step only grows. It doubles when the full dtime1 was used and the
                     ' largest change was below half of DtempMax, and it is capped at tempopt.
                     ' Starting at 1 with tempopt 10 gives 1, 2, 4, 8, 10.
@@ -1500,20 +1498,20 @@ Public Class Th2DCal4
                             If (dtime1 > 0.999 * tempopt) Then dtime1 = tempopt
                         End If
                     End If
-                    dtempt = timen - Th2DCom.TimeNew
+                    trest = timen - Th2DCom.TimeNew
                     If (iterhalf = 0) Then
                         ' Shortens the step to land exactly on the next output time.
-                        If (dtempt < 1.001 * dtime1) Then
-                            Th2DCom.Dtime = dtempt
+                        If (trest < 1.001 * dtime1) Then
+                            Th2DCom.Dtime = trest
                         Else
                             Th2DCom.Dtime = dtime1
                         End If
                     Else ''新しいステップ開始時（計算間隔再設定）
                         ctime1 = Now
-                        dtemp2 = Th2DCom.TimeNew
+                        simtime1 = Th2DCom.TimeNew
                         ctime2 = ctime1
-                        dtime2 = 0.0#
-                        dtemp1 = dtemp2
+                        simtime2 = 0.0#
+                        simtime = simtime1
                         ctime = ctime1
                         Th2DCom.Dtime = Th2DCom.DtimeInit
                         dtime1 = Th2DCom.Dtime
@@ -1523,18 +1521,18 @@ Public Class Th2DCal4
                     If (Th2DCom.NMdivMax > 1 Or iterhalf > 0) Then iterhalf = 0
                 End If
                 tempc = "ﾙｰﾌﾟ終了   "
-                Th2DCom.TimCal(1, Timer1)
-                tempc = tempc & Timer1
+                Th2DCom.TimCal(1, timebuf)
+                tempc = tempc & timebuf
                 gr.Clear(Color.White)
                 gr.DrawString(tempc, fo, br, 1, 1)
-            Loop Until iteration = 1
+            Loop Until iend = 1
         End If
         '***************************************************************
         ''計算処理終了時処理
         ResFile4()
         ProgressBar1.Value = 100
-        Th2DCom.TimCal(1, Timer1)
-        tempc = "END   " & Timer1
+        Th2DCom.TimCal(1, timebuf)
+        tempc = "END   " & timebuf
         SwK.WriteLine(tempc)
         SwK.Close()
         Label1.Text = "計算終了！"
@@ -1542,10 +1540,10 @@ Public Class Th2DCal4
         Label3.Text = tempc
         tempc = "計算が終了しました。"
         Me.BringToFront() ''ｱｸﾃｨﾌにする
-        tempc = tempc & Chr(13) & Chr(10) & Th2DCom.CalcRes
+        tempc = tempc & vbCrLf & Th2DCom.CalcRes
         ' In batch mode the result is only flagged through Kfinish and no message box is shown.
         If Th2DCom.KindBatch = 0 Then
-            MsgBox(tempc, 0, "計算確認")
+            MsgBox(tempc, MsgBoxStyle.OkOnly, "計算確認")
         Else
             Th2DCom.Kfinish = 1
         End If
