@@ -282,7 +282,7 @@ Public Class Th2DDraw
         ' ***************
         Dim Title As String
         Dim i, j, k0, k1, k2, nd0, nd1 As Integer
-        Dim dx, dy, Xc, Xcb, Ycb, area, X0, Y0, X1, Y1 As Single
+        Dim dx, dy, Xc, Xcb, Yc, Ycb, X0, Y0, X1, Y1 As Single
         Dim color1 As Color
         Dim shape(8), shapeb(8) As Single
         ' The mark arrays are rebuilt only after a data change. ReDim zeroes them, so old marks
@@ -317,10 +317,10 @@ Public Class Th2DDraw
         Dim brushc1 As Brush = New SolidBrush(Color.Black)
         Dim brushc2 As Brush = New SolidBrush(Color.Violet)
         Dim penc1 As New Pen(Color.Black, 3)
-        ' Xc and Ycb hold the DPI only for DrawScale. After that they are reused for the
-        ' element-number position, just as Xcb and area are reused for the material number.
+        ' Xc and Yc hold the DPI only for DrawScale. After that they are reused for the
+        ' element-number position, and Xcb and Ycb give the material-number position.
         Xc = gr.DpiX
-        Ycb = gr.DpiY
+        Yc = gr.DpiY
         dx = Th2DCom.Xupper - Th2DCom.Xlower
         dy = Th2DCom.Yupper - Th2DCom.Ylower
         k0 = KspecR
@@ -345,7 +345,7 @@ Public Class Th2DDraw
         ' *******************
         '     draw scale
         ' *******************
-        Call Th2DCom.DrawScale(Th2DCom.Kaxis, Xc, Ycb, dx, dy, Th2DCom.XaxisMin, Th2DCom.XaxisMax,
+        Call Th2DCom.DrawScale(Th2DCom.Kaxis, Xc, Yc, dx, dy, Th2DCom.XaxisMin, Th2DCom.XaxisMax,
         Th2DCom.YaxisMin, Th2DCom.YaxisMax)
         If Th2DCom.Ntype < 4 Then
             Title = "X座標 " & Str(Th2DCom.XaxisMin) & "～" & Str(Th2DCom.XaxisMax)
@@ -368,13 +368,13 @@ Public Class Th2DDraw
                 ' *****************
                 If KdispENum > 0 Then
                     Xc = -0.3
-                    Ycb = 0.3
-                    Call ShapeFuncS(Xc, Ycb, shape)
+                    Yc = 0.3
+                    Call ShapeFuncS(Xc, Yc, shape)
                 End If
                 If KdispMNum > 0 Then
                     Xc = 0.3
-                    Ycb = -0.3
-                    Call ShapeFuncS(Xc, Ycb, shapeb)
+                    Yc = -0.3
+                    Call ShapeFuncS(Xc, Yc, shapeb)
                 End If
                 ' *****************
                 '    要素の塗読　
@@ -423,9 +423,9 @@ Public Class Th2DDraw
                 '   要素のライン描画
                 ' *******************
                 Xc = 0
-                Ycb = 0
+                Yc = 0
                 Xcb = 0
-                area = 0
+                Ycb = 0
                 ' Starting from node 8 makes the first segment close the outline from node 8 to
                 ' node 1.
                 nd1 = Th2DCom.NNelem(i, 8)
@@ -436,11 +436,11 @@ Public Class Th2DDraw
                     nd0 = Th2DCom.NNelem(i, j)
                     If KdispENum > 0 Then
                         Xc = Xc + shape(j) * Th2DCom.X(nd0)
-                        Ycb = Ycb + shape(j) * Th2DCom.Y(nd0)
+                        Yc = Yc + shape(j) * Th2DCom.Y(nd0)
                     End If
                     If KdispMNum > 0 Then
                         Xcb = Xcb + shapeb(j) * Th2DCom.X(nd0)
-                        area = area + shapeb(j) * Th2DCom.Y(nd0)
+                        Ycb = Ycb + shapeb(j) * Th2DCom.Y(nd0)
                     End If
                     ' *****************
                     '   LINE DRAWING
@@ -501,12 +501,12 @@ Public Class Th2DDraw
                 '   要素数の表示
                 ' *******************
                 If KdispENum > 0 Then
-                    Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xc, Ycb)
-                    gr.DrawString(LTrim(i), fontf2, brushc1, Xc, Ycb)
+                    Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xc, Yc)
+                    gr.DrawString(LTrim(i), fontf2, brushc1, Xc, Yc)
                 End If
                 If KdispMNum > 0 Then
-                    Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xcb, area)
-                    gr.DrawString(LTrim(Th2DCom.NumMat(i)), fontf2, brushc2, Xcb, area)
+                    Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xcb, Ycb)
+                    gr.DrawString(LTrim(Th2DCom.NumMat(i)), fontf2, brushc2, Xcb, Ycb)
                 End If
             End If
         Next i
@@ -517,31 +517,31 @@ Public Class Th2DDraw
             i = Th2DCom.KmouseElem
             If Th2DCom.KdrawElem(i) > 0 Then
                 Xc = -0.3
-                Ycb = 0.3
-                Call ShapeFuncS(Xc, Ycb, shape)
+                Yc = 0.3
+                Call ShapeFuncS(Xc, Yc, shape)
                 Xc = 0.3
-                Ycb = -0.3
-                Call ShapeFuncS(Xc, Ycb, shapeb)
+                Yc = -0.3
+                Call ShapeFuncS(Xc, Yc, shapeb)
                 Xc = 0
-                Ycb = 0
+                Yc = 0
                 Xcb = 0
-                area = 0
+                Ycb = 0
                 nd1 = Th2DCom.NNelem(i, 8)
                 For j = 1 To 8
                     nd0 = Th2DCom.NNelem(i, j)
                     Xc = Xc + shape(j) * Th2DCom.X(nd0)
-                    Ycb = Ycb + shape(j) * Th2DCom.Y(nd0)
+                    Yc = Yc + shape(j) * Th2DCom.Y(nd0)
                     Xcb = Xcb + shapeb(j) * Th2DCom.X(nd0)
-                    area = area + shapeb(j) * Th2DCom.Y(nd0)
+                    Ycb = Ycb + shapeb(j) * Th2DCom.Y(nd0)
                     X0 = Th2DCom.X(nd0)
                     Y0 = Th2DCom.Y(nd0)
                     Call Th2DCom.XYCalc2(Th2DCom.Kaxis, X0, Y0)
                     gr.DrawString(LTrim(nd0), fontf1, brushc1, X0, Y0)
                 Next
-                Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xc, Ycb)
-                gr.DrawString(LTrim(i), fontf2, brushc1, Xc, Ycb)
-                Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xcb, area)
-                gr.DrawString(LTrim(Th2DCom.NumMat(i)), fontf2, brushc2, Xcb, area)
+                Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xc, Yc)
+                gr.DrawString(LTrim(i), fontf2, brushc1, Xc, Yc)
+                Call Th2DCom.XYCalc2(Th2DCom.Kaxis, Xcb, Ycb)
+                gr.DrawString(LTrim(Th2DCom.NumMat(i)), fontf2, brushc2, Xcb, Ycb)
             End If
         End If
         fontf1.Dispose()
