@@ -749,9 +749,7 @@ Public Class Th2DDraw
         ' ******************
         '   番号表示の設定
         ' ******************
-        Dim X As Double
-        X = Val(TextBox1.Text)
-        Th2DCom.KnumSize = X
+        Th2DCom.KnumSize = Val(TextBox1.Text)
         If CheckBox1.Checked = True Then
             KdispENum = 1
         Else
