@@ -82,7 +82,7 @@ Public Class Th2DVol
                         ' Ntype 4 treats x as the radius, so each Gauss weight becomes 2π·x·dA,
                         ' giving a volume of revolution. The report then gives only the Z (y)
                         ' coordinate of the centre of gravity.
-                        WTGpp = WTGpp * 6.283185F * XG(Nki)
+                        WTGpp = WTGpp * Dpai * XG(Nki)
                 End Select
                 vbuf = vbuf + WTGpp : rmx = rmx + WTGpp * YG(Nki) : rmy = rmy + WTGpp * XG(Nki)
             Next Ky
