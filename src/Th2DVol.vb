@@ -90,36 +90,35 @@ Public Class Th2DVol
     End Sub
     '●形状関数マトリックスの計算プロシージャ
     Private Sub ShapeFunc(ByVal s As Single, ByVal t As Single)
-        Dim ss, tt, st, tts, stt As Single
-        ' st = s², tts2 = t², stt2 = s·t, tts = s²·t, stt = s·t², st2 = 2·s·t. Shape holds the
-        ' 8-node quadratic shape functions at (-1,-1), (0,-1), (1,-1), (1,0), (1,1), (0,1),
-        ' (-1,1), (-1,0), in that order. Ds and Dt are their derivatives in s and t.
-        ss = s * 2 : tt = t * 2 : st = s * s : Dim tts2 As Single = t * t : Dim stt2 As Single = s * t
-        tts = st * t : stt = s * tts2 : Dim st2 As Single = stt2 * 2
-        Shape(1) = (-1 + stt2 + st + tts2 - tts - stt) / 4
-        Shape(2) = (1 - t - st + tts) / 2
-        Shape(3) = (-1 - stt2 + st + tts2 - tts + stt) / 4
-        Shape(4) = (1 + s - tts2 - stt) / 2
-        Shape(5) = (-1 + stt2 + st + tts2 + tts + stt) / 4
-        Shape(6) = (1 + t - st - tts) / 2
-        Shape(7) = (-1 - stt2 + st + tts2 + tts - stt) / 4
-        Shape(8) = (1 - s - tts2 + stt) / 2
-        Ds(1) = (t + ss - st2 - tts2) / 4
-        Ds(2) = -s + stt2
-        Ds(3) = (-t + ss - st2 + tts2) / 4
-        Ds(4) = (1 - tts2) / 2
-        Ds(5) = (t + ss + st2 + tts2) / 4
-        Ds(6) = -s - stt2
-        Ds(7) = (-t + ss + st2 - tts2) / 4
-        Ds(8) = (-1 + tts2) / 2
-        Dt(1) = (s + tt - st - st2) / 4
-        Dt(2) = (-1 + st) / 2
-        Dt(3) = (-s + tt - st + st2) / 4
-        Dt(4) = -t - stt2
-        Dt(5) = (s + tt + st + st2) / 4
-        Dt(6) = (1 - st) / 2
-        Dt(7) = (-s + tt + st - st2) / 4
-        Dt(8) = -t + stt2
+        Dim s2, t2, ss, sst, sts As Single
+        ' Shape holds the 8-node quadratic shape functions at (-1,-1), (0,-1), (1,-1), (1,0),
+        ' (1,1), (0,1), (-1,1), (-1,0), in that order. Ds and Dt are their derivatives in s and t.
+        s2 = s * 2 : t2 = t * 2 : ss = s * s : Dim tt As Single = t * t : Dim st As Single = s * t
+        sst = ss * t : sts = s * tt : Dim stst As Single = st * 2
+        Shape(1) = (-1 + st + ss + tt - sst - sts) / 4
+        Shape(2) = (1 - t - ss + sst) / 2
+        Shape(3) = (-1 - st + ss + tt - sst + sts) / 4
+        Shape(4) = (1 + s - tt - sts) / 2
+        Shape(5) = (-1 + st + ss + tt + sst + sts) / 4
+        Shape(6) = (1 + t - ss - sst) / 2
+        Shape(7) = (-1 - st + ss + tt + sst - sts) / 4
+        Shape(8) = (1 - s - tt + sts) / 2
+        Ds(1) = (t + s2 - stst - tt) / 4
+        Ds(2) = -s + st
+        Ds(3) = (-t + s2 - stst + tt) / 4
+        Ds(4) = (1 - tt) / 2
+        Ds(5) = (t + s2 + stst + tt) / 4
+        Ds(6) = -s - st
+        Ds(7) = (-t + s2 + stst - tt) / 4
+        Ds(8) = (-1 + tt) / 2
+        Dt(1) = (s + t2 - ss - stst) / 4
+        Dt(2) = (-1 + ss) / 2
+        Dt(3) = (-s + t2 - ss + stst) / 4
+        Dt(4) = -t - st
+        Dt(5) = (s + t2 + ss + stst) / 4
+        Dt(6) = (1 - ss) / 2
+        Dt(7) = (-s + t2 + ss - stst) / 4
+        Dt(8) = -t + st
     End Sub
     '●行列Jの計算プロシージャ
     Private Sub JacobElem(ByVal ie As Integer, ByVal kg As Integer, ByRef dj As Single)
