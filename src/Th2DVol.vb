@@ -6,7 +6,7 @@ Public Class Th2DVol
     Dim XG(9), YG(9), Vol() As Single
     '●数中計算実行プロシージャ
     Private Sub CalcExe()
-        ReDim Rmass(Nmat), Vol(Nmat) : Dim Ic, [In], kt As Integer
+        ReDim Rmass(Nmat), Vol(Nmat) : Dim Ic, Icount, kt As Integer
         Dim emas, rmsx, rmsy As Single
 
         ' These are three-point Gauss points, ±√(3/5) and 0, with weights 5/9, 8/9, 5/9. The
@@ -17,7 +17,7 @@ Public Class Th2DVol
 
         RmTotal = 0 : VTotal = 0
         Dim totmx As Single = 0 : Dim totmy As Single = 0
-        [In] = 0
+        Icount = 0
         For Ic = 1 To Nmat
             ' ElemCalc adds into these ByRef totals without clearing them, so they must be reset
             ' for each material.
@@ -29,11 +29,11 @@ Public Class Th2DVol
                     ElemCalc(kt, rmsx, rmsy, emas)
                     ' The counter carries across materials, and the UI is pumped once every 100
                     ' elements so the progress label can repaint.
-                    If [In] < 99 Then
-                        [In] = [In] + 1
+                    If Icount < 99 Then
+                        Icount = Icount + 1
                     Else
                         System.Windows.Forms.Application.DoEvents()
-                        [In] = 0
+                        Icount = 0
                     End If
                 End If
             Next kt
