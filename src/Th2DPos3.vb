@@ -1721,17 +1721,17 @@ L010:
     ''' </summary>
     Private Sub SideChange(ByVal k1 As Integer, ByVal k2 As Integer)
         Dim ks, kn1, kn2 As Integer
-        Dim n1, n2, x, y As Single
+        Dim x, y As Single
 
         ks = Ksnum(k1)
-        n1 = Xside(k1)
-        n2 = Yside(k1)
+        x = Xside(k1)
+        y = Yside(k1)
         Ksnum(k1) = Ksnum(k2)   ' 節点番号の入れ替え
         Xside(k1) = Xside(k2)
         Yside(k1) = Yside(k2)
         Ksnum(k2) = ks
-        Xside(k2) = n1
-        Yside(k2) = n2
+        Xside(k2) = x
+        Yside(k2) = y
 
         Exit Sub
     End Sub
