@@ -1215,7 +1215,7 @@ L010:
         Dim s1 As String
         Dim font_t As New System.Drawing.Font("ＭＳ ゴシック", 10, FontStyle.Bold)
         Dim i, j, k, kk1, kk2, n1, n2 As Integer
-        Dim y, yy, yyy, zu, zl, ddy, xtics, ytop, ybot, ytail, yfont, yf, n, zz As Single
+        Dim y, yy, yyy, zu, zl, ddy, yband, ytop, ybot, ytail, yfont, yf, n, zz As Single
         Dim xp, xl, xr, xlt, xt, yt As Single
         Dim sums, zmax, zmin As Single
         Dim ColorY As System.Drawing.Color
@@ -1231,12 +1231,12 @@ L010:
         xr = xl + 5
         ytop = Th2DCom.Ylower - 5
         ybot = yy
-        xtics = 20
+        yband = 20
         ' With more than 20 levels each band is 1 px high, and only levels 0, 64, 128, 192 and 256
         ' get a label.
-        If ndiv > 20 Then xtics = 1
+        If ndiv > 20 Then yband = 1
         yfont = 4
-        yyy = ytop + xtics * ndiv
+        yyy = ytop + yband * ndiv
         ytail = 0
 
         For i = 0 To ndiv
@@ -1254,7 +1254,7 @@ L010:
             If i = 0 Then
                 gr.DrawLine(Pen_y, xlt, yyy, xl, yyy)
             Else
-                yyy = yyy - xtics
+                yyy = yyy - yband
                 ' With fill on, each level i paints the legend band between level i-1 and level i
                 ' in level i's colour. ytail keeps the previous band edge.
                 If Th2DCom.Kcolorfill > 0 Then
