@@ -1828,7 +1828,7 @@ L010:
     ''' 86400.2 - 86399.5 = 0.7. A Single near 86400 resolves to about 8 ms.
     ''' </summary>
     Private Function TimeLap(ByVal date1 As Date, ByVal date2 As Date) As Single
-        Dim ts, tx1, tx2 As Single
+        Dim tx1, tx2 As Single
 
         tx1 = 0
         If date1.Date <> date2.Date Then tx2 = 24 * 3600
@@ -1838,9 +1838,8 @@ L010:
         tx2 = tx2 + 3600 * date2.Hour + 60 * date2.Minute
         tx2 = tx2 + date2.Second
         tx2 = tx2 + 0.001 * date2.Millisecond
-        ts = tx2 - tx1
 
-        TimeLap = ts
+        TimeLap = tx2 - tx1
         Exit Function
     End Function
 
