@@ -17,9 +17,9 @@ Partial Public Class Th2DPos2
     Dim KspecR As Integer
 
     ''' <summary>
-    ''' Num1 and Num2 are the nodes holding Zmin and Zmax.
+    ''' NodeMin and NodeMax are the nodes holding Zmin and Zmax.
     ''' </summary>
-    Dim Num1, Num2 As Integer
+    Dim NodeMin, NodeMax As Integer
     ''' <summary>
     ''' Screen position = move + DrawRatio * bitmap position.
     ''' </summary>
@@ -1405,7 +1405,7 @@ Partial Public Class Th2DPos2
     End Sub
     ''' <summary>
     ''' Finds the min and max temperature over all nodes of drawn elements. Because the comparisons
-    ''' are strict, Num1 and Num2 keep the first node found with that value.
+    ''' are strict, NodeMin and NodeMax keep the first node found with that value.
     ''' </summary>
     Private Sub RangeCalc(ByVal k1 As Integer, _
                           ByVal k2 As Integer)
@@ -1422,15 +1422,15 @@ Partial Public Class Th2DPos2
                         n = 1
                         Zmax = Tu(nn)
                         Zmin = Zmax
-                        Num1 = nn
-                        Num2 = nn
+                        NodeMin = nn
+                        NodeMax = nn
                     Else
                         If (Tu(nn) < Zmin) Then
                             Zmin = Tu(nn)
-                            Num1 = nn
+                            NodeMin = nn
                         ElseIf (Tu(nn) > Zmax) Then
                             Zmax = Tu(nn)
-                            Num2 = nn
+                            NodeMax = nn
                         End If
                     End If
 
@@ -1529,12 +1529,12 @@ Partial Public Class Th2DPos2
         If (KcontourPoint > 0) Then
             For k = 1 To 2
                 If (k = 1) Then
-                    pc(1) = Num1
+                    pc(1) = NodeMin
                     zd(1) = Zmin
                     vType(1) = "最低"
                     pen1.Color = Color.Gray
                 Else
-                    pc(2) = Num2
+                    pc(2) = NodeMax
                     zd(2) = Zmax
                     vType(2) = "最高"
                     pen1.Color = Color.Purple
