@@ -1215,7 +1215,7 @@ L010:
         Dim s1 As String
         Dim font_t As New System.Drawing.Font("ＭＳ ゴシック", 10, FontStyle.Bold)
         Dim i, j, k, kk1, kk2, n1, n2 As Integer
-        Dim y, yy, yyy, zu, zl, ddy, xtics, ytop, ybot, ytail, yfont, yf, n, zz As Single
+        Dim y, yy, yyy, zu, zl, ddy, yband, ytop, ybot, ytail, yfont, yf, n, zz As Single
         Dim xp, xl, xr, xlt, xt, yt As Single
         Dim sums, zmax, zmin As Single
         Dim ColorY As System.Drawing.Color
@@ -1231,12 +1231,12 @@ L010:
         xr = xl + 5
         ytop = Th2DCom.Ylower - 5
         ybot = yy
-        xtics = 20
+        yband = 20
         ' With more than 20 levels each band is 1 px high, and only levels 0, 64, 128, 192 and 256
         ' get a label.
-        If ndiv > 20 Then xtics = 1
+        If ndiv > 20 Then yband = 1
         yfont = 4
-        yyy = ytop + xtics * ndiv
+        yyy = ytop + yband * ndiv
         ytail = 0
 
         For i = 0 To ndiv
@@ -1254,7 +1254,7 @@ L010:
             If i = 0 Then
                 gr.DrawLine(Pen_y, xlt, yyy, xl, yyy)
             Else
-                yyy = yyy - xtics
+                yyy = yyy - yband
                 ' With fill on, each level i paints the legend band between level i-1 and level i
                 ' in level i's colour. ytail keeps the previous band edge.
                 If Th2DCom.Kcolorfill > 0 Then
@@ -1721,17 +1721,17 @@ L010:
     ''' </summary>
     Private Sub SideChange(ByVal k1 As Integer, ByVal k2 As Integer)
         Dim ks, kn1, kn2 As Integer
-        Dim n1, n2, x, y As Single
+        Dim x, y As Single
 
         ks = Ksnum(k1)
-        n1 = Xside(k1)
-        n2 = Yside(k1)
+        x = Xside(k1)
+        y = Yside(k1)
         Ksnum(k1) = Ksnum(k2)   ' 節点番号の入れ替え
         Xside(k1) = Xside(k2)
         Yside(k1) = Yside(k2)
         Ksnum(k2) = ks
-        Xside(k2) = n1
-        Yside(k2) = n2
+        Xside(k2) = x
+        Yside(k2) = y
 
         Exit Sub
     End Sub
@@ -1828,7 +1828,7 @@ L010:
     ''' 86400.2 - 86399.5 = 0.7. A Single near 86400 resolves to about 8 ms.
     ''' </summary>
     Private Function TimeLap(ByVal date1 As Date, ByVal date2 As Date) As Single
-        Dim ts, tx1, tx2 As Single
+        Dim tx1, tx2 As Single
 
         tx1 = 0
         If date1.Date <> date2.Date Then tx2 = 24 * 3600
@@ -1838,9 +1838,8 @@ L010:
         tx2 = tx2 + 3600 * date2.Hour + 60 * date2.Minute
         tx2 = tx2 + date2.Second
         tx2 = tx2 + 0.001 * date2.Millisecond
-        ts = tx2 - tx1
 
-        TimeLap = ts
+        TimeLap = tx2 - tx1
         Exit Function
     End Function
 
